@@ -197,7 +197,7 @@ Public Class frmPrincipal
         frmRamales.ShowDialog()
     End Sub
 
-    Private Sub btnSalir_Click(sender As Object, e As EventArgs) Handles btnSalir.Click
+    Private Sub btnSalir_Click(sender As Object, e As EventArgs) Handles btnSalir.Click, CerrarToolStripMenuItem.Click
         Me.Close()
     End Sub
 

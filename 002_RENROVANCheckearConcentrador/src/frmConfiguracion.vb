@@ -131,7 +131,7 @@ Public Class frmConfiguracion
 
 
             If File.Exists(archCrypt) Then
-                crypto.EncryptOrDecryptFile(archCrypt, stream, crypto.CreateKey("<CLAVE_CIFRADO>"), crypto.CreateIV("<CLAVE_CIFRADO>"), EncriptacionLogica.CryptoAction.ActionDecrypt, False)
+                crypto.EncryptOrDecryptFile(archCrypt, stream, crypto.CreateKey("<ENCRYPTION_KEY>"), crypto.CreateIV("<ENCRYPTION_KEY>"), EncriptacionLogica.CryptoAction.ActionDecrypt, False)
                 conf.Load(stream.BaseStream)
             Else
                 conf.AddConfig("GENERALES")
@@ -173,7 +173,7 @@ Public Class frmConfiguracion
 
             ' The old encrypted file is removed so the output is written fresh.
             If File.Exists(archCrypt) Then File.Delete(archCrypt)
-            crypto.EncryptOrDecryptFile(archTempCrypt, archCrypt, crypto.CreateKey("<CLAVE_CIFRADO>"), crypto.CreateIV("<CLAVE_CIFRADO>"), EncriptacionLogica.CryptoAction.ActionEncrypt, False)
+            crypto.EncryptOrDecryptFile(archTempCrypt, archCrypt, crypto.CreateKey("<ENCRYPTION_KEY>"), crypto.CreateIV("<ENCRYPTION_KEY>"), EncriptacionLogica.CryptoAction.ActionEncrypt, False)
             File.Delete(archTemp)
             File.Delete(archTempCrypt)
 

@@ -160,11 +160,10 @@ Public Class LectorBinario
     End Function
 
     Private Sub CalcularTotales(ByRef fileData As ArchivoBinario)
-        ' A sum over an empty table yields DBNull, which cannot convert to Decimal. Totals are
-        ' computed before the summary row below is added to the same table, so the sum covers
-        ' only rows added by records.
-        If fileData.TablaVentas.Rows.Count > 0 Then
-            fileData.ImporteTotal = CType(fileData.TablaVentas.Compute("Sum(Tarifa)", ""), Decimal)
+        ' A sum over an empty table yields DBNull, which cannot convert to Decimal. The amount
+        ' is the sum of the fares of the detail rows added by the records.
+        If fileData.TablaVentasDetalle.Rows.Count > 0 Then
+            fileData.ImporteTotal = CType(fileData.TablaVentasDetalle.Compute("Sum(Tarifa)", ""), Decimal)
         End If
 
         If fileData.TablaVentasKm.Rows.Count > 0 Then

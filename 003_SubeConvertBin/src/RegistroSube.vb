@@ -9,22 +9,22 @@ Partial Friend MustInherit Class RegistroSube
     ''' </summary>
     Protected _MessageError As String
     Protected _Size As Integer
-    Protected _RegistroVisualizador As IVisualizador
+    Protected _RegistroVisualizador As Object
     Protected _Version As Short
 
-    Friend ReadOnly Property MessageError As String
+    Friend ReadOnly Property MessageError As String Implements IRegistroSube.MessageError
         Get
             Return _MessageError
         End Get
     End Property
 
-    Friend ReadOnly Property Size As Integer
+    Friend ReadOnly Property Size As Integer Implements IRegistroSube.Size
         Get
             Return _Size
         End Get
     End Property
 
-    Friend ReadOnly Property RegistroVisualizador As IVisualizador
+    Friend ReadOnly Property RegistroVisualizador As IVisualizador Implements IRegistroSube.RegistroVisualizador
         Get
             Return _RegistroVisualizador
         End Get
@@ -48,7 +48,7 @@ Partial Friend MustInherit Class RegistroSube
     ''' The bytes are turned into hex text and parsed as one big-endian unsigned number, which is
     ''' returned as decimal text. For example, bytes 01 02 give "0102", which is 258.
     ''' </summary>
-    Protected Function ReadByte7(byteFieldData() As Byte) As String
+    Protected Function ReadByte7(ParamArray byteFieldData() As Byte) As String
         Return Convert.ToUInt64(BitConverter.ToString(byteFieldData, 0).Replace("-", ""), 16)
     End Function
 
@@ -75,7 +75,7 @@ Partial Friend MustInherit Class RegistroSube
     ''' Big-endian signed 32-bit value, so FF FF FF FF gives -1. The array is reversed in place on
     ''' little-endian machines, so callers pass a fresh copy, as the Read4 wrapper does.
     ''' </summary>
-    Protected Function ReadDWORD(byteFieldData() As Byte) As Integer
+    Protected Function ReadDWORD(ParamArray byteFieldData() As Byte) As Integer
         If IsLittleEndian Then
             Array.Reverse(byteFieldData)
         End If
@@ -86,7 +86,7 @@ Partial Friend MustInherit Class RegistroSube
     ''' Packed 32-bit big-endian timestamp: the top 15 bits are a day number and the low 17 bits are
     ''' seconds. 17 bits reach 131,071, which covers the 86,400 seconds of a day.
     ''' </summary>
-    Protected Function ReadDate(byteFieldData() As Byte) As Date
+    Protected Function ReadDate(ParamArray byteFieldData() As Byte) As Date
 
         If BitConverter.IsLittleEndian Then
             Array.Reverse(byteFieldData)

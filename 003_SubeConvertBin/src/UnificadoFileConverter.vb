@@ -20,6 +20,7 @@ Public Interface IRegistroSube
     ''' malformed.
     ''' </summary>
     Function Leer(ByRef fileData As FileDataView, ByVal byteData() As Byte, ByVal start As Integer) As Boolean
+    Function Leer(ByRef fileData As ArchivoBinario, ByVal byteData() As Byte, ByVal start As Integer) As Boolean
 
     ReadOnly Property MessageError As String
 

@@ -1,0 +1,8 @@
+Module Program
+
+    <STAThread>
+    Sub Main()
+        ProcessArgumentsAndRun()
+    End Sub
+
+End Module
