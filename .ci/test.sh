@@ -3,6 +3,12 @@
 set -uo pipefail
 cd "$(dirname "$0")/.."
 dotnet build SubeSuite.slnx -c Debug -nologo -v q || exit 1
+# The SQL Server stand-in (stubs/SqlServer) for 004's tests, on the port its data file and 004's SERVER use.
+mkdir -p /tmp/sqlstandin
+mono stubs/SqlServer/bin/Debug/net48/SqlServerStandIn.exe 14330 stubs/SqlServer/Datos.xml /tmp/sqlstandin/out.xml > /tmp/sqlstandin/log.txt 2>&1 &
+standin=$!
+trap 'kill $standin 2>/dev/null' EXIT
+for i in $(seq 50); do (exec 3<>/dev/tcp/127.0.0.1/14330) 2>/dev/null && break; sleep 0.2; done
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe
 status=0; passed=0; failed=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do

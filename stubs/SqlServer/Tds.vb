@@ -113,7 +113,7 @@ Friend Module Tipos
             Case TypeCode.Boolean
                 Return New TipoTds With {.Codigo = &H68, .Largo = 1}
             Case TypeCode.Decimal
-                Return New TipoTds With {.Codigo = &H6A, .Largo = 9, .Precision = 18, .Escala = 6}
+                Return New TipoTds With {.Codigo = &H6A, .Largo = 17, .Precision = 18, .Escala = 6}
             Case TypeCode.DateTime
                 Return New TipoTds With {.Codigo = &H6F, .Largo = 8}
             Case TypeCode.Double
@@ -177,10 +177,13 @@ Friend Module Tipos
                 w.Write(dias)
                 w.Write(CUInt(tics))
             Case &H6A
+                ' Sign byte and a 16-byte magnitude, as SQL Server's decimal length 17 (SqlClient's bulk
+                ' copy writes all 16 bytes whatever the precision).
                 Dim d As Decimal = CDec(v)
-                w.Write(CByte(9))
+                w.Write(CByte(17))
                 w.Write(If(d < 0, CByte(0), CByte(1)))
                 w.Write(CULng(Decimal.Round(Math.Abs(d) * CDec(10 ^ t.Escala))))
+                w.Write(0UL)
         End Select
     End Sub
 

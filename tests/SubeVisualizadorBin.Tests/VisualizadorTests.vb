@@ -31,8 +31,11 @@ Public Class VisualizadorTests
 
     ''' <summary>Hands the next modal window to accion, which must close it.</summary>
     Private Shared Sub AlAbrirse(accion As Action(Of Form))
-        Dim t As New Timer With {.Interval = 100}
+        Dim t As New Timer With {.Interval = 100}, vueltas = 0
         AddHandler t.Tick, Sub()
+                               ' Gives up after 10 s so a window that never opened is not answered in a later test.
+                               vueltas += 1
+                               If vueltas > 100 Then t.Dispose()
                                Dim modal = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
                                If modal IsNot Nothing Then
                                    t.Dispose()
@@ -76,7 +79,7 @@ Public Class VisualizadorTests
     Sub LineaDeComandos_AbreElBinario()
         ' Started as its users start it; an empty .bin makes the reader's "Error!" box appear.
         Dim vacio = BinFile.Escribir(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "vacio.bin"))
-        Dim programa = Process.Start(New ProcessStartInfo("mono", $"""{GetType(frmPrincipal).Assembly.Location}"" ""{vacio}""") With {.UseShellExecute = False})
+        Dim programa = Process.Start(New ProcessStartInfo("mono", $"""{Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SubeVisualizadorBin.exe")}"" ""{vacio}""") With {.UseShellExecute = False})
         Try
             Dim visto = False
             For i = 1 To 60
@@ -87,7 +90,7 @@ Public Class VisualizadorTests
             Next
             Assert.True(visto)
         Finally
-            programa.Kill()
+            If Not programa.HasExited Then programa.Kill()
         End Try
     End Sub
 

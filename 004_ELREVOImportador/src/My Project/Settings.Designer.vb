@@ -16,14 +16,14 @@ Namespace My
             End Get
         End Property
 
-        <Global.System.Configuration.ApplicationScopedSetting(), Global.System.Configuration.DefaultSettingValue("sa")>
+        <Global.System.Configuration.ApplicationScopedSetting(), Global.System.Configuration.DefaultSettingValue("sube")>
         Public ReadOnly Property USER As String
             Get
                 Return CType(Me("USER"), String)
             End Get
         End Property
 
-        <Global.System.Configuration.ApplicationScopedSetting(), Global.System.Configuration.DefaultSettingValue("<SQL_PASSWORD>")>
+        <Global.System.Configuration.ApplicationScopedSetting(), Global.System.Configuration.DefaultSettingValue("sube")>
         Public ReadOnly Property PASSWORD As String
             Get
                 Return CType(Me("PASSWORD"), String)
