@@ -481,7 +481,10 @@ Public Class frmPrincipal
         If tablaBinarios.InvokeRequired Then
             tablaBinarios.Invoke(New Action(Of Fila)(AddressOf AgregarFilaTablaBinarios), f)
         Else
-            tablaBinarios.Rows.Add(f.Nombre, f.Fecha, f.Coche, f.Boletos, f.Km)
+            ' Mono raises RowsAdded before Rows.Add(values) sets the values, so the row is filled first.
+            Dim fila As New DataGridViewRow
+            fila.CreateCells(tablaBinarios, f.Nombre, f.Fecha, f.Coche, f.Boletos, f.Km)
+            tablaBinarios.Rows.Add(fila)
         End If
     End Sub
 

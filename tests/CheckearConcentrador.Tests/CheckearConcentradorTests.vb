@@ -139,7 +139,6 @@ Public Class CheckearConcentradorTests
                  Dim f = Abrir()
                  Traer(f, #12/1/2026#, #12/2/2026#)
                  Dim filas = Control(Of DataGridView)(f, "tablaBinarios").Rows.Cast(Of DataGridViewRow)
-                 Console.WriteLine(String.Join(",", {"txtRojo", "txtAmarillo", "txtTotales"}.Select(Function(t) Control(Of TextBox)(f, t).Text)))
                  Assert.Equal({"33 0 12,34 Yellow", "22 2 0 Red", "11 2 12,34 0"},
                               filas.Select(Function(r) String.Format(New Globalization.CultureInfo("es-AR"), "{0} {1} {2} {3}",
                                   r.Cells("cCoche").Value, r.Cells("cBoletos").Value, r.Cells("cKm").Value, r.DefaultCellStyle.BackColor.Name)))

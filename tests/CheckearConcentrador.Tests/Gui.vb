@@ -31,7 +31,7 @@ Module Gui
                             End Sub)
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
-        t.Join()
+        If Not t.Join(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("A window stayed open")
         If fallo IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(fallo).Throw()
     End Sub
 
