@@ -61,13 +61,18 @@ Public Class frmPrincipal
     End Sub
 
     Private Sub btnCancelar_Click(sender As Object, e As EventArgs) Handles btnCancelar.Click
-        ' The test is for equality with Background alone. While the worker is blocked, for example
-        ' inside Invoke or Sleep, its state also carries WaitSleepJoin, and the click does
-        ' nothing. When it does abort, tUi's Join returns and Finalizar still runs.
-        If threadImportar IsNot Nothing AndAlso threadImportar.ThreadState = ThreadState.Background Then
+        ' The abort is sent once the worker waits on this form (WaitSleepJoin, inside Invoke), which
+        ' it does at its next Set call while this click runs. Sent while it reads, the abort lands
+        ' in catch blocks (SubeConvertBin, System.Data, SqlClient) that, under Mono, swallow it, and
+        ' the run went on. tUi's Join then returns and Finalizar still runs. The abort comes
+        ' before the message, which the run (Leer2) would otherwise clear.
+        Do While threadImportar IsNot Nothing AndAlso threadImportar.ThreadState = ThreadState.Background
+            Thread.Sleep(1)
+        Loop
+        If threadImportar IsNot Nothing AndAlso threadImportar.ThreadState.HasFlag(ThreadState.WaitSleepJoin) Then
+            threadImportar.Abort()
             MessageError = "Importación cancelada por el usuario"
             Log.Warn("Importación cancelada por el usuario")
-            threadImportar.Abort()
         End If
     End Sub
 
@@ -363,11 +368,11 @@ Public Class frmPrincipal
             Log.Debug("Obteniendo lista de binarios a importar")
             SetAccion("Obteniendo lista de binarios a importar")
             listaArchivos = Directory.GetFiles(pathPendientes, "*.bin").ToList
-            ' The path is lowered because the pattern is case-sensitive. It needs a backslash,
-            ' three word characters, then groups of 4, 3, 5, 10, 5, 8 and 6 digits joined by
+            ' The path is lowered because the pattern is case-sensitive. It needs a backslash or
+            ' slash, three word characters, then groups of 4, 3, 5, 10, 5, 8 and 6 digits joined by
             ' underscores, then two digits, a dot, two digits and .bin. Files that do not match
             ' stay in PENDIENTES untouched.
-            Dim rgx As Regex = New Regex("^.*\\\w{3}_\d{4}_\d{3}_\d{5}_\d{10}_\d{5}_\d{8}_\d{6}_\d{2}\.\d{2}\.bin$")
+            Dim rgx As Regex = New Regex("^.*[\\/]\w{3}_\d{4}_\d{3}_\d{5}_\d{10}_\d{5}_\d{8}_\d{6}_\d{2}\.\d{2}\.bin$")
             listaArchivos = listaArchivos.Where(Function(f) rgx.IsMatch(f.ToLower())).ToList
             ' The limit takes files from the front of the list in the order GetFiles returned
             ' them.

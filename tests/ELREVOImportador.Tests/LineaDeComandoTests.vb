@@ -104,7 +104,7 @@ Public Class LineaDeComandoTests
 
     <Fact>
     Public Sub DebugYTraceBajanElNivelDelLog()
-        ' NLog.config logs from Info up, so these lines are written only at the level just set.
+        ' Each option logs the level it sets.
         Ejecutar("-d -x")
         Assert.Contains("DEBUG ELREVO.Importador.Main   Cambiado a modo de log debug", Log())
 
