@@ -61,7 +61,6 @@ Partial Class frmConfiguracion
         'btnEditar
         '
         Me.btnEditar.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnEditar.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnEditar.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnEditar.Location = New System.Drawing.Point(392, 57)
         Me.btnEditar.Name = "btnEditar"
@@ -172,7 +171,6 @@ Partial Class frmConfiguracion
         'btnConfirmar
         '
         Me.btnConfirmar.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnConfirmar.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnConfirmar.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnConfirmar.Location = New System.Drawing.Point(392, 59)
         Me.btnConfirmar.Name = "btnConfirmar"
@@ -218,7 +216,6 @@ Partial Class frmConfiguracion
         'btnAgregar
         '
         Me.btnAgregar.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnAgregar.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnAgregar.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnAgregar.Location = New System.Drawing.Point(402, 10)
         Me.btnAgregar.Name = "btnAgregar"
@@ -230,7 +227,6 @@ Partial Class frmConfiguracion
         'btnLimpiar
         '
         Me.btnLimpiar.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnLimpiar.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnLimpiar.Font = New System.Drawing.Font("Verdana", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnLimpiar.Location = New System.Drawing.Point(240, 227)
         Me.btnLimpiar.Name = "btnLimpiar"

@@ -66,8 +66,6 @@ Public Class frmConfiguracion
             MessageBox.Show("Datos incorrectos", "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
 
-        ' Editar has DialogResult Cancel in the designer, which closes the form on click;
-        ' resetting to None keeps the dialog open.
         Me.DialogResult = Windows.Forms.DialogResult.None
     End Sub
 

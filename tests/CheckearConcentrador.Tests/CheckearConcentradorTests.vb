@@ -81,13 +81,17 @@ Public Class CheckearConcentradorTests
              End Sub)
     End Sub
 
+    ' Each button is pressed in its own step, while the dialog runs its own loop: a button that
+    ' closed the dialog would leave the next steps undone.
     <Fact>
     Sub ConfiguracionAgregaUnConcentrador()
         EscribirIni({"Norte"})
         EnUI(Sub()
                  Dim f = Abrir()
-                 AlAbrir(Of frmConfiguracion)(Sub(c)
-                                                  Pulsar(c, "btnAgregar")
+                 AlAbrir(Of frmConfiguracion)(Sub(c) Pulsar(c, "btnAgregar"),
+                                              Sub(c) Pulsar(c, "btnLimpiar"),
+                                              Sub(c) Pulsar(c, "btnAgregar"),
+                                              Sub(c)
                                                   Teclear(c, "txtNombre", "Oeste")
                                                   Teclear(c, "txtUsuario", "renrovan")
                                                   Teclear(c, "txtContraseña", "renrovan")
@@ -112,8 +116,12 @@ Public Class CheckearConcentradorTests
                                                   Teclear(c, "txtUsuario", "renrovan")
                                                   Teclear(c, "txtContraseña", "mala")
                                                   Pulsar(c, "btnEditar")
+                                              End Sub,
+                                              Sub(c)
                                                   Teclear(c, "txtContraseña", "renrovan")
                                                   Pulsar(c, "btnEditar")
+                                              End Sub,
+                                              Sub(c)
                                                   Teclear(c, "txtNombre", "Norte Nuevo")
                                                   Pulsar(c, "btnConfirmar")
                                               End Sub)

@@ -35,9 +35,15 @@ Module Gui
         If fallo IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(fallo).Throw()
     End Sub
 
-    ''' <summary>Runs pasos on the next shown T, from inside its modal loop.</summary>
-    Sub AlAbrir(Of T As Form)(pasos As Action(Of T))
-        Pendientes.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) pasos(CType(f, T))))
+    ''' <summary>
+    ''' Runs pasos on the next shown T, from inside its modal loop, each on a later tick than the one
+    ''' before ended and only while T is still shown, so a dialog that closes early skips the rest.
+    ''' </summary>
+    Sub AlAbrir(Of T As Form)(ParamArray pasos As Action(Of T)())
+        Pendientes.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f)
+                                                                                pasos(0)(CType(f, T))
+                                                                                If pasos.Length > 1 Then AlAbrir(pasos.Skip(1).ToArray)
+                                                                            End Sub))
     End Sub
 
     Private Function Formularios() As Form()
