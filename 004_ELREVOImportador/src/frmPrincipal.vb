@@ -275,6 +275,8 @@ Public Class frmPrincipal
     ''' </summary>
     Private Sub Finalizar()
         SetHoraFin(Now.ToString("HH:mm:ss"))
+        SetTitFinVisible(True)
+        SetHoraFinVisible(True)
         If Mostrar Then Thread.Sleep(100)
 
         BorrarArchivoControlImportacion(pathPendientes, MessageError)
@@ -878,7 +880,8 @@ Public Class frmPrincipal
 
     ''' <summary>
     ''' Each setter re-invokes itself on the UI thread when called from a worker. Invoke is
-    ''' synchronous, so the worker waits until the label is updated.
+    ''' synchronous, so the worker waits until the label is updated. The Visible setters invoke on
+    ''' the form: under Mono a hidden label has no handle, so its own InvokeRequired is False.
     ''' </summary>
     Private Sub SetDir(s As String)
         If lblDir.InvokeRequired Then
@@ -905,16 +908,16 @@ Public Class frmPrincipal
     End Sub
 
     Private Sub SetHoraFinVisible(b As Boolean)
-        If lblHoraFin.InvokeRequired Then
-            lblHoraFin.Invoke(New Action(Of Boolean)(AddressOf SetHoraFinVisible), b)
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of Boolean)(AddressOf SetHoraFinVisible), b)
         Else
             lblHoraFin.Visible = b
         End If
     End Sub
 
     Private Sub SetTitFinVisible(b As Boolean)
-        If lblTitFin.InvokeRequired Then
-            lblTitFin.Invoke(New Action(Of Boolean)(AddressOf SetTitFinVisible), b)
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of Boolean)(AddressOf SetTitFinVisible), b)
         Else
             lblTitFin.Visible = b
         End If
@@ -929,16 +932,16 @@ Public Class frmPrincipal
     End Sub
 
     Private Sub SetArchivosVisible(b As Boolean)
-        If lblArchivos.InvokeRequired Then
-            lblArchivos.Invoke(New Action(Of Boolean)(AddressOf SetArchivosVisible), b)
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of Boolean)(AddressOf SetArchivosVisible), b)
         Else
             lblArchivos.Visible = b
         End If
     End Sub
 
     Private Sub SetTitArchivosVisible(b As Boolean)
-        If lblTitArchivos.InvokeRequired Then
-            lblTitArchivos.Invoke(New Action(Of Boolean)(AddressOf SetTitArchivosVisible), b)
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of Boolean)(AddressOf SetTitArchivosVisible), b)
         Else
             lblTitArchivos.Visible = b
         End If
@@ -964,16 +967,16 @@ Public Class frmPrincipal
     End Function
 
     Private Sub SetActualVisible(b As Boolean)
-        If lblActual.InvokeRequired Then
-            lblActual.Invoke(New Action(Of Boolean)(AddressOf SetActualVisible), b)
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of Boolean)(AddressOf SetActualVisible), b)
         Else
             lblActual.Visible = b
         End If
     End Sub
 
     Private Sub SetTitActualVisible(b As Boolean)
-        If lblTitActual.InvokeRequired Then
-            lblTitActual.Invoke(New Action(Of Boolean)(AddressOf SetTitActualVisible), b)
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of Boolean)(AddressOf SetTitActualVisible), b)
         Else
             lblTitActual.Visible = b
         End If

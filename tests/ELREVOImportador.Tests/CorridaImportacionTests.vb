@@ -295,12 +295,17 @@ Public Class CorridaImportacionTests
     End Sub
 
     <Fact>
-    Public Sub ConMostrarDaLaCantidadYSiempreVisibleCambiaTopMost()
+    Public Sub ConMostrarMuestraContadoresYHoraDeFinYSiempreVisibleCambiaTopMost()
         Binario(Ejemplo())
         Binario(Ejemplo())
-        Dim topMost As New List(Of Boolean)
+        Dim topMost As New List(Of Boolean), vistos As New List(Of String)
 
         Mostrando(Sub(f)
+                      ' When the end time shows, each label's text if it is shown and made by the form's
+                      ' thread: under Mono one made visible from the import thread is never drawn.
+                      Dim etiquetas = {"lblTitArchivos", "lblArchivos", "lblTitActual", "lblActual", "lblTitFin"}.Select(Function(n) Control(Of Label)(f, n))
+                      AddHandler Control(Of Label)(f, "lblHoraFin").VisibleChanged,
+                          Sub(l, e) vistos.AddRange(etiquetas.Append(l).Select(Function(x As Label) If(x.Visible And Not x.InvokeRequired, x.Text, "-")))
                       Dim siempreVisible = CType(CType(Control(Of MenuStrip)(f, "MenuStrip").Items(0), ToolStripMenuItem).DropDownItems(0), ToolStripMenuItem)
                       siempreVisible.PerformClick()
                       topMost.Add(f.TopMost)
@@ -309,6 +314,8 @@ Public Class CorridaImportacionTests
                   End Sub)
 
         Assert.Equal({True, False}, topMost)
+        Assert.Equal({"Archivos:", "2", "Actual:", "2", "Hora de fin:"}, vistos.Take(5))
+        Assert.Matches("^\d\d:\d\d:\d\d$", vistos(5))
         Assert.Equal({"Importación finalizada - Se importaron 2 binarios"}, Mensajes)
     End Sub
 
