@@ -22,7 +22,7 @@ Public Class LectorBinario
     Public Function LeerCabecera(pathArchivo As String) As Boolean
         Try
             If _LogeaRegistros Then
-                _FileLog = New IO.StreamWriter(IO.File.Open(System.IO.Path.Combine(Environment.CurrentDirectory, "Logs\Log_registros.txt"), IO.FileMode.OpenOrCreate))
+                _FileLog = New IO.StreamWriter(IO.File.Open(System.IO.Path.Combine(Environment.CurrentDirectory, "Logs\Log_registros.txt"), IO.FileMode.Append))
 
                 _FileLog.WriteLine("{0} -Inicio importación de binario {1}", Now.ToString("dd/MM/yyyy HH:mm:ss:ffff"), pathArchivo)
             End If
@@ -50,6 +50,7 @@ Public Class LectorBinario
             Return True
         Catch ex As Exception
             _MessageError = ex.Message
+            If _FileLog IsNot Nothing Then _FileLog.Close()
             Return False
         End Try
     End Function
@@ -60,7 +61,10 @@ Public Class LectorBinario
     ''' </summary>
     Public Function LeerArchivo(pathArchivo As String) As Boolean
         If _LogeaRegistros Then _FileLog.WriteLine("{0} -    Inicio importación datos", Now.ToString("dd/MM/yyyy HH:mm:ss:ffff"))
-        If Not LeerRenglones(pathArchivo, _Archivo) Then Return False
+        If Not LeerRenglones(pathArchivo, _Archivo) Then
+            If _LogeaRegistros Then _FileLog.Close()
+            Return False
+        End If
         If _LogeaRegistros Then _FileLog.WriteLine("{0} -    Inicio importación totales", Now.ToString("dd/MM/yyyy HH:mm:ss:ffff"))
         CalcularTotales(_Archivo)
         If _LogeaRegistros Then _FileLog.Close()
@@ -191,14 +195,14 @@ Public Class LectorBinario
         newRow("FechaHoraBajada") = fileData.FechaBajada
         newRow("Legajo") = fileData.Legajo
         newRow("LegajoOriginal") = fileData.Legajo
-        newRow("ImporteTotal") = 0
+        newRow("ImporteTotal") = fileData.ImporteTotal
         newRow("Boletos") = 0
         newRow("Registros") = fileData.Registros
         newRow("RegistrosMonetarios") = fileData.RegistrosMonetarios
         newRow("RegistrosPowerUp") = fileData.RegistrosPowerUp
         newRow("RegistrosError15") = fileData.RegistrosError15
         newRow("RegistrosError36") = fileData.RegistrosError36
-        newRow("KmTotales") = 0
+        newRow("KmTotales") = fileData.KmTotales
         newRow("KmProductivos") = 0
         newRow("Dominio") = fileData.Dominio
         newRow("EOD") = fileData.EOD

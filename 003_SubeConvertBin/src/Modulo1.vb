@@ -208,6 +208,8 @@ Friend Class Registro71
         ' Integer.Parse throws instead of returning False when the text is not a number. A
         ' malformed version byte therefore surfaces as an exception, not through _MessageError.
         Dim x As Integer = Integer.Parse(ReadBYTE(New Byte() {byteData(start + 1)}))
+        _Version = x
+
 
         ' This record accepts versions 6 to 9 and maps them to the same lengths record 70 uses for
         ' 1 to 4. Those are 114, 118, and 128 for both 8 and 9.
@@ -236,7 +238,7 @@ Friend Class Registro71
         _registrosFecha.Registros += 1
 
         '' RESULTADO
-        _RegistroVisualizador = New RegistroVisualizador8()
+        _RegistroVisualizador = New RegistroVisualizador71()
         _RegistroVisualizador.RECORD_VERSION = _Version
         _RegistroVisualizador.FECHA = _fecha
         Return True
@@ -255,7 +257,7 @@ Friend Class Registro71
         _registrosFecha.Registros += 1
 
         '' RESULTADO
-        _RegistroVisualizador = New RegistroVisualizador8()
+        _RegistroVisualizador = New RegistroVisualizador71()
         _RegistroVisualizador.RECORD_VERSION = _Version
         _RegistroVisualizador.FECHA = _fecha
         Return True
@@ -347,6 +349,7 @@ Friend Class Registro75
         _registro.Purse_Issuer = _purseIssuer
         _registro.Purse_ID = _purseID
         _registro.Transaction_Type = _transactionType
+        _registro.Transaction_Amount = _transactionAmount
         _registro.Purse_Balance = _purseBalance
         _registro.LTC = _ltc
         _registro.PTC = _ptc
@@ -388,7 +391,7 @@ Public Class RegistroVisualizador75
 
     Private _Version As String
     Private _CardIssuerID As Integer
-    Private _InternalSerialNumber As Integer
+    Private _InternalSerialNumber As Long
     Private _PurseIssuer As Integer
     Private _PurseId As Integer
     Private _TransactionType As Integer
@@ -434,11 +437,11 @@ Public Class RegistroVisualizador75
         End Set
     End Property
 
-    Public Property SAM_Internal_Serial_Number_CSN As Integer
+    Public Property SAM_Internal_Serial_Number_CSN As Long
         Get
             Return _InternalSerialNumber
         End Get
-        Set(value As Integer)
+        Set(value As Long)
             _InternalSerialNumber = value
         End Set
     End Property

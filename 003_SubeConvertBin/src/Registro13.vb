@@ -20,6 +20,8 @@ Class Registro13
 
     Protected Friend Overrides Function Leer(ByRef fileData As ArchivoBinario, byteData() As Byte, start As Integer) As Boolean
         If Not VerificarVersion(byteData, start) Then Return False
+        ' Skips the type and version bytes, so DTSN is bytes 2 to 5 and the date bytes 6 to 9.
+        start += 2
         Dim DTSN = Read4(byteData, start)
         Dim _FechaPorBloque = ReadDate(byteData, start)
         ' The key is the Date part only, so times within one day share a counter.

@@ -236,6 +236,8 @@ Friend Class Registro14
         start += 2
         Dim dTSN As Integer = Read4(byteData, start)
         Dim fechaEvento As Date = ReadDate(byteData, start)
+        ' Version 2's device block (38 bytes) sits between the date and the card data.
+        If _Version = 2 Then start += 38
         Dim cardIssuerId As Integer = Read2(byteData, start)
         Dim brand As String = ReadText16(byteData, start)
         Dim appType As String = ReadText10(byteData, start)
@@ -247,7 +249,7 @@ Friend Class Registro14
         Dim transactionToken As Long = Read16(byteData, start)
         Dim panHash As String = ReadText32(byteData, start)
         Dim cardBin As Integer = Read4(byteData, start)
-        Dim last4Pan As Integer = Read4(byteData, start)
+        Dim last4Pan As Integer = Read2(byteData, start)
 
         Dim oRegistroVisualizador14 As New RegistroVisualizador14
         oRegistroVisualizador14.RECORD_VERSION = _Version

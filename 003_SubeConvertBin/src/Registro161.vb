@@ -49,10 +49,10 @@ Friend Class Registro161
             start += 1
             Read2(byteData, start)
             Read2(byteData, start)
-            Dim operatorId As Int32 = Read4(byteData, start)
-            Read1(byteData, start)
-            Read1(byteData, start)
             Read4(byteData, start)
+            Read1(byteData, start)
+            Read1(byteData, start)
+            Dim operatorId As Int32 = Read4(byteData, start)
             Read4(byteData, start)
 
             ' A zero operator id leaves fileData.Legajo as it was, so the last non-zero id

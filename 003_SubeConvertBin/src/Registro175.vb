@@ -16,6 +16,7 @@ Friend Class Registro175
   ''' </summary>
   Protected Overrides Function VerificarVersion(byteData As Byte(), start As Integer) As Boolean
     Dim v As Integer = Integer.Parse(ReadBYTE({byteData(start + 1)}))
+    Me._Version = v
     If (v <> 3) Then
       Me._MessageError = String.Concat("El registro 175 en la posición ", start, " leído tiene una versión no soportada (", v, ")")
       Return False
@@ -107,6 +108,7 @@ Friend Class Registro175
         registro.RECORD_VERSION = Me._Version
         registro.DTSN = cardSerialNumber
         registro.FECHA = fecha
+        registro.CARD_SERIAL_NUMBER = serialNumber
         registro.TYPE = type
         registro.SECTION = seccion
         registro.MODE = mode
@@ -210,6 +212,7 @@ Friend Class Registro175
         registro.RECORD_VERSION = Me._Version
         registro.DTSN = cardSerialNumber
         registro.FECHA = fecha
+        registro.CARD_SERIAL_NUMBER = serialNumber
         registro.TYPE = type
         registro.SECTION = seccion
         registro.MODE = mode

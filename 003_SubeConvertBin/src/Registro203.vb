@@ -72,6 +72,8 @@ Class Registro203
         reg.CARD_VERSION = cardVersion
         reg.CARD_VERSION_INTEGRATION_SECTOR = cardVersionIntegrationSector
         reg.APPLICATION_VERSION = applicationVersion
+        reg.APPLICATION_ID = applicationId
+        reg.APPLICATION_ISSUER_ID = applicationIssuerId
         reg.DESTINY_SECTION = destinySection
         reg.LINE_DETAIL_ID = lineDetailID
         reg.LINE_MASTER_ID = lineMasterId
@@ -191,6 +193,8 @@ Class Registro203
         reg.CARD_VERSION = cardVersion
         reg.CARD_VERSION_INTEGRATION_SECTOR = cardVersionIntegrationSector
         reg.APPLICATION_VERSION = applicationVersion
+        reg.APPLICATION_ID = applicationId
+        reg.APPLICATION_ISSUER_ID = applicationIssuerId
         reg.DESTINY_SECTION = destinySection
         reg.LINE_DETAIL_ID = lineDetailID
         reg.LINE_MASTER_ID = lineMasterId

@@ -56,9 +56,10 @@ Friend Class Registro213
         Dim registro_DTSN As Integer = Read4(byteData, start)
         Dim registro_fecha As DateTime = ReadDate(byteData, start)
 
-        ' Versions 1 to 3 index single bytes at fixed offsets from start; building those arrays
-        ' does not move start. Version 1 has a 4-byte serial number, which ends the version fields
-        ' at +21.
+        ' Versions 1 to 3 index single bytes at fixed offsets from the record's first byte, 10
+        ' bytes before start here; building those arrays does not move start. Version 1 has a
+        ' 4-byte serial number, which ends the version fields at +21.
+        If _Version < 4 Then start -= 10
         If _Version = 1 Then
             registro_number = ReadDWORD({byteData(start + 10), byteData(start + 11), byteData(start + 12), byteData(start + 13)})
             registro_function = ReadBYTE({byteData(start + 14)})
@@ -184,8 +185,9 @@ Friend Class Registro213
         Dim registro_DTSN As Integer = Read4(byteData, start)
         Dim registro_fecha As DateTime = ReadDate(byteData, start)
 
-        ' Versions 1 to 3 use fixed byte offsets from start, as in the other overload. A short
-        ' buffer throws, since there is no Try.
+        ' Versions 1 to 3 use fixed byte offsets from the record's first byte, as in the other
+        ' overload. A short buffer throws, since there is no Try.
+        If _Version < 4 Then start -= 10
         If _Version = 1 Then
             registro_number = ReadDWORD({byteData(start + 10), byteData(start + 11), byteData(start + 12), byteData(start + 13)})
             registro_function = ReadBYTE({byteData(start + 14)})

@@ -240,7 +240,7 @@ Class Registro220
                             kmRechazados = True
                             ' Rejected kilometres are subtracted from the shift distance at
                             ' Fin_Turno.
-                            fileData.KilometrosRechazadosTurno = fileData.KilometrosServicio
+                            fileData.KilometrosRechazadosTurno += fileData.KilometrosServicio
                         Else
                             Dim duracion As TimeSpan = (fechaHoraEvento - fileData.UltimoInicioServicio).Value
                             ' A zero duration is treated as one hour, which avoids division by
@@ -249,7 +249,7 @@ Class Registro220
                             Dim velocidadPromedio As Decimal = fileData.KilometrosServicio / If(duracion.TotalHours = 0, 1, duracion.TotalHours)
                             If velocidadPromedio > 90 Then  'Al importar los archivos la aplicación de Sube alerta si el promedio de velocidad desde el inicio del servicio > 90. Si se da esta situación se rechaza el servicio
                                 kmRechazados = True
-                                fileData.KilometrosRechazadosTurno = fileData.KilometrosServicio
+                                fileData.KilometrosRechazadosTurno += fileData.KilometrosServicio
                             End If
                         End If
                     End If
@@ -304,9 +304,13 @@ Class Registro220
             fila("KmRechazados") = kmRechazados
             fila("Error") = errorType
 
-            ' The shift is cleared only after the row has read its start time and totals.
+            ' The shift is cleared only after the row has read its start time and totals, and so
+            ' is the start of a service that this row closes.
             If esTipoFinDeTurno Then
                 LimpiarTurno(fileData)
+            End If
+            If esTipoCierreServicio Then
+                fileData.UltimoInicioServicio = Nothing
             End If
 
             ' Zero coordinates never overwrite the last known position.
@@ -424,6 +428,7 @@ Class Registro220
             End With
 
             Dim esTipoFinDeTurno As Boolean = False
+            Dim esTipoCierreServicio As Boolean = False
             Dim kmRechazados As Boolean = False
             Dim errorType As CodigoError = CodigoError.Sin_Error
 
@@ -506,18 +511,19 @@ Class Registro220
                     If fileData.kmServicio > 1000 Then
                         If fileData.fechaInicioServicio > fechaHoraEvento Then
                             kmRechazados = True
-                            fileData.kmTurnoRechazados = fileData.kmServicio
+                            fileData.kmTurnoRechazados += fileData.kmServicio
                         Else
                             Dim duracion As TimeSpan = (fechaHoraEvento - fileData.fechaInicioServicio).Value
                             Dim velocidadPromedio As Decimal = Convert.ToDouble(fileData.kmServicio) / If(duracion.TotalHours = 0, 1, duracion.TotalHours)
                             If velocidadPromedio > 90 Then
                                 kmRechazados = True
-                                fileData.kmTurnoRechazados = fileData.kmServicio
+                                fileData.kmTurnoRechazados += fileData.kmServicio
                             End If
                         End If
                     End If
 
                     fileData.ServicioAbierto = False
+                    esTipoCierreServicio = True
                 Case TipoPuntoControl.Cambio_Seccion
                     If fileData.fechaInicioServicio Is Nothing Then
                         fileData.fechaInicioServicio = fechaHoraEvento
@@ -587,6 +593,9 @@ Class Registro220
 
             If esTipoFinDeTurno Then
                 LimpiarTurno(fileData)
+            End If
+            If esTipoCierreServicio Then
+                fileData.fechaInicioServicio = Nothing
             End If
 
             If latitud <> 0 Then

@@ -342,6 +342,11 @@ Friend Class Registro7
             'Obtener CHECK_OUT
             Dim CHECK_OUT As Integer = Read1(byteData, start)
 
+            'Obtener SENTIDO
+            Dim SENTIDO As Integer = Read1(byteData, start)
+
+            Dim CheckOutTim As Integer = Read2(byteData, start)
+
             ' As in the other overload, version 2 has one extra byte that is skipped.
             If _Version = 2 Then
                 Read1(byteData, start)
@@ -376,6 +381,8 @@ Friend Class Registro7
             visualizador.FARE_VALUE = FARE_VALUE
             visualizador.CHECK_IN = CHECK_IN
             visualizador.CHECK_OUT = CHECK_OUT
+            visualizador.SENTIDO = SENTIDO
+            visualizador.CheckOut_Time = CheckOutTim
             _RegistroVisualizador = visualizador
 
             ' importe never changes, so D_IMPORTE_DESCUENTO is always 0.

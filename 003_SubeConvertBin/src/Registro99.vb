@@ -20,6 +20,7 @@ Class Registro99
         ' Integer.Parse throws on text that is not a whole number, and the index throws on a
         ' buffer too short for offset 1. Leer runs this inside its Try.
         version = Integer.Parse(ReadBYTE({byteData(start + 1)}))
+        _Version = version
 
         Select Case version
 

@@ -170,8 +170,13 @@ Partial Friend MustInherit Class RegistroSube
         Return value
     End Function
 
-    Protected Function Read8(byteData() As Byte, ByRef start As Integer) As Integer
-        Dim value As Integer = ReadDWORD({byteData(start + 0), byteData(start + 1), byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5), byteData(start + 6), byteData(start + 7)})
+    ''' <summary>
+    ''' Big-endian signed 64-bit value, so identifiers beyond the 32-bit range keep all eight bytes.
+    ''' </summary>
+    Protected Function Read8(byteData() As Byte, ByRef start As Integer) As Long
+        Dim valorCompleto() As Byte = {byteData(start + 0), byteData(start + 1), byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5), byteData(start + 6), byteData(start + 7)}
+        If IsLittleEndian Then Array.Reverse(valorCompleto)
+        Dim value As Long = ToInt64(valorCompleto, 0)
         start += 8
         Return value
     End Function
@@ -261,7 +266,9 @@ Partial Friend MustInherit Class RegistroSube
     End Function
 
     Protected Function ReadText7(byteData() As Byte, ByRef start As Integer) As String
-        Return System.Text.Encoding.ASCII.GetString({byteData(start + 0), byteData(start + 1), byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5), byteData(start + 6)})
+        Dim value As String = System.Text.Encoding.ASCII.GetString({byteData(start + 0), byteData(start + 1), byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5), byteData(start + 6)})
+        start += 7
+        Return value
     End Function
     Protected Function ReadText32(byteData() As Byte, ByRef start As Integer) As String
         Dim value As String = ReadText({byteData(start + 0), byteData(start + 1), byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5), byteData(start + 6), byteData(start + 7), byteData(start + 8), byteData(start + 9), byteData(start + 10), byteData(start + 11), byteData(start + 12), byteData(start + 13), byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17), byteData(start + 18), byteData(start + 19), byteData(start + 20), byteData(start + 21), byteData(start + 22), byteData(start + 23), byteData(start + 24), byteData(start + 25), byteData(start + 26), byteData(start + 27), byteData(start + 28), byteData(start + 29), byteData(start + 30), byteData(start + 31)})

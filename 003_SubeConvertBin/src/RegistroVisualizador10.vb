@@ -174,12 +174,12 @@ Public Class RegistroVisualizador10
         End Get
     End Property
 
-    Private _InternalSamSerialNumber As Integer
-    Public Property INTERNAL_SAM_SERIAL_NUMBER As Integer
+    Private _InternalSamSerialNumber As Long
+    Public Property INTERNAL_SAM_SERIAL_NUMBER As Long
         Get
             Return _InternalSamSerialNumber
         End Get
-        Set(value As Integer)
+        Set(value As Long)
             _InternalSamSerialNumber = value
         End Set
     End Property
@@ -317,12 +317,12 @@ Public Class RegistroVisualizador10
         End Set
     End Property
 
-    Private _MobileDeviceHwId As Integer
-    Public Property MOBILE_DEVICE_HW_ID As Integer
+    Private _MobileDeviceHwId As Long
+    Public Property MOBILE_DEVICE_HW_ID As Long
         Get
             Return _MobileDeviceHwId
         End Get
-        Set(value As Integer)
+        Set(value As Long)
             _MobileDeviceHwId = value
         End Set
     End Property
@@ -337,12 +337,12 @@ Public Class RegistroVisualizador10
         End Set
     End Property
 
-    Private _TripTokenId As Integer
-    Public Property TRIP_TOKEN_ID As Integer
+    Private _TripTokenId As Long
+    Public Property TRIP_TOKEN_ID As Long
         Get
             Return _TripTokenId
         End Get
-        Set(value As Integer)
+        Set(value As Long)
             _TripTokenId = value
         End Set
     End Property

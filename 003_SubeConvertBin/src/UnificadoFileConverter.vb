@@ -55,7 +55,7 @@ Public Class UnificadoFileConverter
         If _logeaRegistros Then
             ' The path is relative to the current working directory, and the Logs folder must
             ' already exist or opening the file throws.
-            fileLog = New System.IO.StreamWriter(System.IO.File.Open(IO.Path.Combine(Environment.CurrentDirectory, "Logs\Log_registros.txt"), IO.FileMode.OpenOrCreate))
+            fileLog = New System.IO.StreamWriter(System.IO.File.Open(IO.Path.Combine(Environment.CurrentDirectory, "Logs\Log_registros.txt"), IO.FileMode.Append))
             fileLog.WriteLine("{0} -Inicio importación de binario {1}", Now.ToString("dd/MM/yyyy HH:mm:ss:ffff"), fileToRead)
         End If
 
@@ -67,35 +67,44 @@ Public Class UnificadoFileConverter
         myFileData.TableFileResumenData = CreateTableFileResumenData()
         myFileData.TableFileSeccionesData = CreateTableFileSeccionData()
 
-        'CARGA HEADER
-        If _logeaRegistros Then
-            fileLog.WriteLine("{0} -    Inicio importación cabecera", Now.ToString("dd/MM/yyyy HH:mm:ss:ffff"))
-        End If
-        LoadHeader(fileToRead, myFileData)
+        ' A header or record that throws still closes the log before the exception goes on, so
+        ' the next logged read can open it again.
+        Try
+            'CARGA HEADER
+            If _logeaRegistros Then
+                fileLog.WriteLine("{0} -    Inicio importación cabecera", Now.ToString("dd/MM/yyyy HH:mm:ss:ffff"))
+            End If
+            LoadHeader(fileToRead, myFileData)
 
-        'RECEPCIONA ARCHIVO COMO BINARIO
-        If _logeaRegistros Then
-            fileLog.WriteLine("{0} -    Inicio importación datos", Now.ToString("dd/MM/yyyy HH:mm:ss:ffff"))
-        End If
-        If Not LoadData(fileToRead, myFileData) Then
+            'RECEPCIONA ARCHIVO COMO BINARIO
+            If _logeaRegistros Then
+                fileLog.WriteLine("{0} -    Inicio importación datos", Now.ToString("dd/MM/yyyy HH:mm:ss:ffff"))
+            End If
+            If Not LoadData(fileToRead, myFileData) Then
+                If _logeaRegistros Then
+                    fileLog.Close()
+                End If
+                ' On a parse failure the caller gets Nothing and must read MessageError. Rows already
+                ' added to the tables are dropped with the FileDataView.
+                Return Nothing
+            End If
+
+            If _logeaRegistros Then
+                fileLog.WriteLine("{0} -    Inicio importación totales", Now.ToString("dd/MM/yyyy HH:mm:ss:ffff"))
+            End If
+            ' Must run after LoadData. It sums the detail and GPS rows and copies the counters that
+            ' the record readers filled in.
+            LoadFooter(myFileData)
+
             If _logeaRegistros Then
                 fileLog.Close()
             End If
-            ' On a parse failure the caller gets Nothing and must read MessageError. Rows already
-            ' added to the tables are dropped with the FileDataView.
-            Return Nothing
-        End If
-
-        If _logeaRegistros Then
-            fileLog.WriteLine("{0} -    Inicio importación totales", Now.ToString("dd/MM/yyyy HH:mm:ss:ffff"))
-        End If
-        ' Must run after LoadData. It sums the detail and GPS rows and copies the counters that
-        ' the record readers filled in.
-        LoadFooter(myFileData)
-
-        If _logeaRegistros Then
-            fileLog.Close()
-        End If
+        Catch
+            If _logeaRegistros Then
+                fileLog.Close()
+            End If
+            Throw
+        End Try
 
         Return myFileData
     End Function
