@@ -37,7 +37,7 @@ Partial Class frmCodigos
         Me.listItems.Name = "listItems"
         Me.listItems.SelectionMode = System.Windows.Forms.SelectionMode.None
         Me.listItems.Size = New System.Drawing.Size(243, 212)
-        Me.listItems.Sorted = True
+        Me.listItems.Sorted = False
         Me.listItems.TabIndex = 0
         Me.listItems.TabStop = False
         '

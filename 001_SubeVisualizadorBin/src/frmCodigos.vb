@@ -7,8 +7,8 @@ Public Class frmCodigos
 
         ' Agregue cualquier inicialización después de la llamada a InitializeComponent().
         Me.Text = titulo
-        ' The list box sorts items as text, so 10 precedes 9.
-        For Each item As Integer In listaItems
+        ' Added in numeric order, since a sorted list box would order them as text (10 before 9).
+        For Each item As Integer In listaItems.OrderBy(Function(i) i)
             Me.listItems.Items.Add(item)
         Next
 

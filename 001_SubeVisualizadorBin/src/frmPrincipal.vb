@@ -64,7 +64,10 @@ Public Class frmPrincipal
         Next
 
         ' The three dialogs are rebuilt for every file, and their buttons are enabled only here.
-        ' The click handlers therefore never see Nothing.
+        ' The click handlers therefore never see Nothing. The previous file's dialogs are disposed.
+        If Me.frmDet IsNot Nothing Then Me.frmDet.Dispose()
+        If Me.frmLineas IsNot Nothing Then Me.frmLineas.Dispose()
+        If Me.frmRamales IsNot Nothing Then Me.frmRamales.Dispose()
         Me.frmDet = New frmDetalles(cant)
         Me.btnDetalles.Enabled = True
 
