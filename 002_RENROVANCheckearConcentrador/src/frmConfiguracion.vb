@@ -131,6 +131,7 @@ Public Class frmConfiguracion
             If File.Exists(archCrypt) Then
                 crypto.EncryptOrDecryptFile(archCrypt, stream, crypto.CreateKey("<ENCRYPTION_KEY>"), crypto.CreateIV("<ENCRYPTION_KEY>"), EncriptacionLogica.CryptoAction.ActionDecrypt, False)
                 conf.Load(stream.BaseStream)
+                stream.Close()
             Else
                 conf.AddConfig("GENERALES")
             End If

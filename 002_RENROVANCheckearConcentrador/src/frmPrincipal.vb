@@ -83,6 +83,7 @@ Public Class frmPrincipal
                                     cr.CreateKey("<ENCRYPTION_KEY>"), cr.CreateIV("<ENCRYPTION_KEY>"), EncriptacionLogica.CryptoAction.ActionDecrypt, False)
 
             Dim source As New Nini.Config.IniConfigSource(tr.BaseStream)
+            tr.Close()
             source.CaseSensitive = False
             source.AutoSave = False
 
@@ -224,9 +225,9 @@ Public Class frmPrincipal
                                         If Not DateTime.Compare(DateTime.Parse(fecha.ToShortDateString), pickerHasta.Value) > 0 Then
                                             Try
                                                 Dim pathDest As String = IO.Path.Combine(IO.Path.Combine(Application.StartupPath, "Binarios"), remoto.Name)
-                                                Dim salida As FileStream = File.OpenWrite(pathDest)
-                                                client.DownloadFile(Path.Combine(concRoot, remoto.Name).Replace("\", "/"), salida)
-                                                salida.Close()
+                                                Using salida As FileStream = File.OpenWrite(pathDest)
+                                                    client.DownloadFile(Path.Combine(concRoot, remoto.Name).Replace("\", "/"), salida)
+                                                End Using
                                                 File.SetLastWriteTime(pathDest, fecha)
                                                 descargados.Add(remoto.Name)
                                             Catch ex As Exception
