@@ -96,6 +96,7 @@ Public Class ArchivoBinario
     Public Sub CrearCierreServicio(fechaHoraEvento As DateTime)
         AgregarCierre(fechaHoraEvento, Registro220.TipoPuntoControl.Cierre_Servicio, Registro220.CodigoError.Inicio_Servicio_Sin_Fin, BoletosServicio, ImporteServicio)
         UltimoInicioServicio = Nothing
+        ServicioAbierto = False
     End Sub
 
     ''' <summary>

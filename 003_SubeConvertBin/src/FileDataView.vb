@@ -229,6 +229,7 @@ Public Class FileDataView
         ' caller treats the service as closed from here on. Unlike CrearCierreTurno, this row
         ' never reads fechaInicioServicio, so the order here changes no column.
         Me.fechaInicioServicio = Nothing
+        Me.ServicioAbierto = False
         TableFileGpsData.Rows.Add(row220)
 
         ' There is one RegistrosFecha per calendar day, matched on the date only, so any time of

@@ -128,11 +128,14 @@ Public Class LectorBinarioTests
         Dim ruta = Escribir(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"), NombreEjemplo),
                             R100(Dia.AddHours(8)), R203(Dia.AddHours(8.1), 1, 51, 5, 2, 1),
                             R220(Dia.AddHours(8.2), 2, 5, 0), R220(Dia.AddHours(8.3), 3, 7, 0), R22(Dia.AddHours(8.4), 4, 15000),
-                            R220(Dia.AddHours(10), 5, 5, 0), R99(Dia.AddHours(11)))
+                            R220(Dia.AddHours(10), 5, 5, 0), R220(Dia.AddHours(10.5), 6, 7, 0), R99(Dia.AddHours(11)))
         Dim km = Leer(ruta).Archivo.TablaVentasKm.Rows.Cast(Of DataRow)
 
-        ' Inicio de turno, inicio de servicio, los dos cierres creados y el nuevo inicio de turno.
-        Assert.Equal({5, 7, 8, 6, 5}, km.Select(Function(r) CInt(r("TipoEvento"))))
+        ' Inicio de turno, inicio de servicio, los dos cierres creados, el nuevo inicio de turno y
+        ' un nuevo servicio, sin otro cierre del servicio ya cerrado.
+        Assert.Equal({5, 7, 8, 6, 5, 7}, km.Select(Function(r) CInt(r("TipoEvento"))))
+        Dim gps = New UnificadoFileConverter().ReadFile(ruta, False, 1000).TableFileGpsData.Rows.Cast(Of DataRow)
+        Assert.Equal({5, 7, 8, 6, 5, 7}, gps.Select(Function(r) CInt(r("C_TIPO_EVENTO"))))
         Dim cierreServicio = km(2)
         Assert.Equal(Dia.AddHours(10).AddSeconds(-2), cierreServicio("FechaHoraEvento"))
         Assert.Equal(1S, cierreServicio("Boletos"))
