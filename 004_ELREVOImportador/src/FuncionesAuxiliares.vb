@@ -26,8 +26,8 @@ Module FuncionesAuxiliares
                 Dim old As DateTime = IO.File.GetCreationTime(archivo_destino)
                 'obtengo la fecha de creacion del archivo a mover
                 Dim recent As DateTime = IO.File.GetCreationTime(archivo)
-                'comparo las fechas y si la del destino es posterior, reemplazo
-                If old > recent Then
+                'comparo las fechas y si la del archivo a mover es posterior, reemplazo
+                If recent > old Then
                     'sobrescribo el destino con el archivo a mover
                     IO.File.Copy(archivo, archivo_destino, True)
                 End If
@@ -36,7 +36,7 @@ Module FuncionesAuxiliares
             End If
 
             ' Runs in both branches, so the source is removed even when an existing
-            ' destination was kept.
+            ' destination as new or newer was kept.
             IO.File.Delete(archivo)
         Catch ex As Exception
             Log.Error(ex, "Error al intentar mover el archivo {0}", IO.Path.GetFileName(archivo))

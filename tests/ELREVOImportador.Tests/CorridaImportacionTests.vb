@@ -191,6 +191,10 @@ Public Class CorridaImportacionTests
         Dim validos = {Binario(Ejemplo()), Binario(Ejemplo(), empresa:=2)}
         Dim importado = Binario(Ejemplo())
         Dejar("Ventas", Path.GetFileName(importado))
+        ' An older file of its name already in IMPORTADOS gives way to it.
+        Dim anterior = Escribir(Path.Combine(ventas, "IMPORTADOS", Path.GetFileName(importado)), SinBoletos())
+        File.SetLastWriteTime(anterior, Now.AddHours(-1))
+        Dim contenido = File.ReadAllBytes(importado)
         Dim rechazados = {Binario(Ejemplo(), fecha:="20261399"), Binario(Ejemplo().Take(9).ToArray()), Binario(Ejemplo(), empresa:=9),
                           Binario(Ejemplo(), coche:=0), Binario(ConImporteInvalido()), Binario(SinBoletos())}
         Escribir(Path.Combine(pendientes, "otro.bin"), Ejemplo())
@@ -198,6 +202,7 @@ Public Class CorridaImportacionTests
         Dim log = Correr()
 
         Assert.Equal(Nombres(validos.Append(importado)), Archivos("IMPORTADOS"))
+        Assert.Equal(contenido, File.ReadAllBytes(anterior))
         Assert.Equal(Nombres(rechazados), Archivos("RECHAZADOS"))
         Assert.Equal({"otro.bin"}, Archivos("PENDIENTES"))
         Dim ds = Resultado()
