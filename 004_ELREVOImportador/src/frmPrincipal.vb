@@ -249,7 +249,7 @@ Public Class frmPrincipal
         DescomprimirArchivos(pathPendientes, IO.Path.Combine(pathImportar, "ZIP"))
         MoverArchivosEnCarpeta(pathPendientes)
 
-        CargarEmpresas(MessageError)
+        If Not CargarEmpresas(MessageError) Then Exit Sub
         ' This must run after oEmp.Inicializar, because the log target takes oEmp's connection
         ' string.
         ConfigurarBaseLog()

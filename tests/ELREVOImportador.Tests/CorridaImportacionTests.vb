@@ -300,6 +300,18 @@ Public Class CorridaImportacionTests
     End Sub
 
     <Fact>
+    Public Sub SinEmpresaConectadaDejaLosArchivos()
+        ' The only company's database, SUBE009, does not exist.
+        Dim empresas = datos.Tables("RENROVAN000.dbo.EMPRESAS")
+        empresas.Rows.Clear()
+        empresas.Rows.Add(9, 1, 0, "", "sube", "sube")
+        Dim ruta = Binario(Ejemplo())
+
+        Assert.Contains("No se encuentran empresas configuradas", Correr())
+        Assert.True(File.Exists(ruta))
+    End Sub
+
+    <Fact>
     Public Sub ConMostrarMuestraContadoresYHoraDeFinYSiempreVisibleCambiaTopMost()
         Binario(Ejemplo())
         Binario(Ejemplo())
