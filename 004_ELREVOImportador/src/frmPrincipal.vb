@@ -31,6 +31,11 @@ Public Class frmPrincipal
     Private pathImportados As String = String.Empty
     Private pathRechazados As String = String.Empty
     Private cantidadImportados As Integer = 0
+    ''' <summary>
+    ''' True once no other process's marker was found, so the marker in PENDIENTES is this run's
+    ''' and Finalizar deletes it.
+    ''' </summary>
+    Private archivoControlPropio As Boolean = False
     Private listaEmpresas As New List(Of DatosEmpresa)
     Private listaCodigosLaboratorio As New List(Of Integer)
 
@@ -235,6 +240,7 @@ Public Class frmPrincipal
             Log.Fatal(MessageError)
             Exit Sub
         End If
+        archivoControlPropio = True
 
         ' OrElse creates the marker only if the delete succeeded. File.Delete does not throw when
         ' the file is missing, so a first run passes.
@@ -279,7 +285,7 @@ Public Class frmPrincipal
         SetHoraFinVisible(True)
         If Mostrar Then Thread.Sleep(100)
 
-        BorrarArchivoControlImportacion(pathPendientes, MessageError)
+        If archivoControlPropio Then BorrarArchivoControlImportacion(pathPendientes, MessageError)
 
         Log.Info("Importación finalizada - Se importaron {0} binarios{1}", cantidadImportados, Environment.NewLine)
 

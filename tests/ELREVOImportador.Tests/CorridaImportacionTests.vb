@@ -289,6 +289,8 @@ Public Class CorridaImportacionTests
 
         Assert.Contains("No se importan archivos nuevos porque " & motivo, Correr())
         Assert.True(File.Exists(ruta))
+        ' The marker is the other process's, so it stays.
+        Assert.True(File.Exists(Path.Combine(pendientes, control)))
     End Sub
 
     <Fact>
