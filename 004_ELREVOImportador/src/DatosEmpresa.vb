@@ -114,6 +114,7 @@ Public NotInheritable Class DatosEmpresa
       Log.Debug("Limpiando temporales")
       frm.SetAccion(String.Format("Procesando empresa {0} - Limpiando temporales", _Empresa))
       If LimpiarTemp(sqlTrans) = False Then
+        oNeg.CancelarTransaccion(sqlTrans)
         Return False
       End If
       Log.Debug("Limpiar temporales OK")
@@ -144,6 +145,8 @@ Public NotInheritable Class DatosEmpresa
       Next
     Catch ex As Exception
       Log.[Error](ex)
+      _MessageError = String.Format("Error al intentar borrar los binarios a reimportar - {0}", If(String.IsNullOrEmpty(oNeg.MessageError), ex.Message, oNeg.MessageError))
+      oNeg.CancelarTransaccion(sqlTrans)
       Return False
     End Try
     ' The bulk copy joins the same transaction as the truncates and deletes, so
@@ -310,6 +313,7 @@ Public NotInheritable Class DatosEmpresa
       Log.Debug("Limpiando temporales")
       frm.SetAccion(String.Format("Procesando empresa {0} - Limpiando temporales", _Empresa))
       If LimpiarTemp2(sqlTrans) = False Then
+        LogicaVentas.CancelarTransaccion(sqlTrans)
         Return False
       End If
       Log.Debug("Limpiar temporales OK")
@@ -334,6 +338,8 @@ Public NotInheritable Class DatosEmpresa
       Next
     Catch ex As Exception
       Log.[Error](ex)
+      _MessageError = String.Format("Error al intentar borrar los binarios a reimportar - {0}", If(String.IsNullOrEmpty(LogicaVentas.MessageError), ex.Message, LogicaVentas.MessageError))
+      LogicaVentas.CancelarTransaccion(sqlTrans)
       Return False
     End Try
     Dim bulk As New SqlBulkCopy(LogicaVentas.Conexion, SqlBulkCopyOptions.[Default], sqlTrans)

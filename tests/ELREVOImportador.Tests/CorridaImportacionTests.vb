@@ -338,17 +338,23 @@ Public Class CorridaImportacionTests
         Assert.Equal({"Importación finalizada - Se importaron 2 binarios"}, Mensajes)
     End Sub
 
-    <Fact>
-    Public Sub PasoQueFallaDeshaceYTerminaConSuMensaje()
-        ' With a column less, the last bulk copy (sube.VentasSeccionesTemp) fails.
-        Dim secciones = datos.Tables("SUBE007.sube.VentasSeccionesTemp")
-        secciones.Columns.RemoveAt(secciones.Columns.Count - 1)
+    <Theory>
+    <InlineData("VentasSeccionesTemp", False, "N", "Error al intentar insertar datos en empresa RENROVAN007.sube.VentasSeccionesTemp - ")>
+    <InlineData("VentasSeccionesTemp", True, "N", "No se pueden limpiar las tablas temporales - Invalid object name")>
+    <InlineData("Ventas", True, "S", "Error al intentar borrar los binarios a reimportar - Invalid object name")>
+    Public Sub PasoQueFallaDeshaceYTerminaConSuMensaje(tabla As String, sinTabla As Boolean, reimporta As String, mensaje As String)
+        ' With a column less, the last bulk copy (sube.VentasSeccionesTemp) fails; without the
+        ' table, the cleanup of the temp tables does, or the search for earlier imports of a
+        ' reimport.
+        Dim t = datos.Tables("SUBE007.sube." & tabla)
+        If sinTabla Then datos.Tables.Remove(t) Else t.Columns.RemoveAt(t.Columns.Count - 1)
+        Parametro("RE_IMPORTA_VENTAS", reimporta)
         Dejar("VentasTemp", "resto.bin")
         Dim ruta = Binario(Ejemplo())
 
         Mostrando()
 
-        Assert.StartsWith("Error al intentar insertar datos en empresa RENROVAN007.sube.VentasSeccionesTemp - ", Assert.Single(Mensajes))
+        Assert.StartsWith(mensaje, Assert.Single(Mensajes))
         Assert.True(File.Exists(ruta))
         ' No transaction is left open, and the temp tables are as they were.
         Dim sube As New WINDAZ4.Sube.ConcentradorLogica
