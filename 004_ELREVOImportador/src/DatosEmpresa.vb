@@ -127,8 +127,8 @@ Public NotInheritable Class DatosEmpresa
       Dim listaABorrar As New List(Of String)
       For Each archivo As String In listaArchivos
         ' A delete runs only when reimportaBinarios is set and the file already has rows in the
-        ' database. A failed delete is logged, the loop goes on, and the file is dropped from the
-        ' list afterwards.
+        ' database. A failed delete is logged, the loop goes on, and the file and its rows are
+        ' dropped from the list and tables afterwards.
         If reimportaBinarios AndAlso oNeg.Traer(archivo, sqlTrans).Rows.Count > 0 Then
           Log.Debug("Borrando binario {0} de la base de datos", archivo)
           If oNeg.Borrar(archivo, sqlTrans) = False Then
@@ -142,6 +142,11 @@ Public NotInheritable Class DatosEmpresa
       ' folder nor counted, so it stays in the pending folder.
       For Each item In listaABorrar
         listaArchivos.Remove(item)
+        For Each t As DataTable In {Concentrador, ConcentradorDetalle, ConcentradorKm, ConcentradorResumen, ConcentradorTransacciones, ConcentradorSecciones}
+          For Each fila In t.Rows.Cast(Of DataRow).Where(Function(f) item.Equals(f("C_ARCHIVO"))).ToList()
+            t.Rows.Remove(fila)
+          Next
+        Next
       Next
     Catch ex As Exception
       Log.[Error](ex)
@@ -335,6 +340,11 @@ Public NotInheritable Class DatosEmpresa
       Next
       For Each item In listaABorrar
         _ListaArchivos2.Remove(item)
+        For Each t As DataTable In {_TablaVentas, _TablaVentasDetalle, _TablaVentasKm, _TablaVentasTransacciones, _TablaVentasSecciones}
+          For Each fila In t.Rows.Cast(Of DataRow).Where(Function(f) item.Equals(f("Archivo"))).ToList()
+            t.Rows.Remove(fila)
+          Next
+        Next
       Next
     Catch ex As Exception
       Log.[Error](ex)

@@ -260,6 +260,24 @@ Public Class CorridaImportacionTests
     End Sub
 
     <Fact>
+    Public Sub BorradoQueFallaNoCopiaOtraVezElArchivo()
+        Parametro("RE_IMPORTA_VENTAS", "S")
+        Parametro("SUBE_EXPORTA_TEMPS", "N")
+        ' Without sube.VentasSecciones, deleting an earlier import fails; the export that needs it
+        ' is not run.
+        datos.Tables.Remove("SUBE007.sube.VentasSecciones")
+        Dim binarios = {Binario(Ejemplo()), Binario(Ejemplo())}
+        Dejar("Ventas", Path.GetFileName(binarios(0)))
+
+        Correr()
+
+        ' The file whose earlier import stays is left out, rows and all.
+        Dim ds = Resultado()
+        Assert.Equal(Nombres({binarios(1)}), Filas(ds, "VentasTemp"))
+        Assert.Equal(Nombres({binarios(0)}), Filas(ds, "Ventas"))
+    End Sub
+
+    <Fact>
     Public Sub ComprimidosYSubcarpetasPasanAPendientes()
         Dim fuente = Path.Combine(carpeta, "fuente")
         Dim binarios = {Binario(Ejemplo(), dentro:=Path.Combine(fuente, "zip", "dia")), Binario(Ejemplo(), dentro:=Path.Combine(fuente, "unziped")),
