@@ -214,6 +214,8 @@ Public NotInheritable Class DatosEmpresa
       Log.[Error](ex, "Error al intentar insertar datos en RENROVAN{0}..{1}", Empresa.ToString("D3"), tabla)
       _MessageError = String.Format("Error al intentar insertar datos en empresa RENROVAN{0}..{1} - {2}", Empresa.ToString("D3"), tabla, ex.Message)
       Return False
+    Finally
+      bulk.Close()
     End Try
     ' With NoExportar set, validation and bulk delete are skipped. The temp rows are still
     ' committed and the files are still moved.
@@ -403,6 +405,8 @@ Public NotInheritable Class DatosEmpresa
       Log.[Error](ex, "Error al intentar insertar datos en RENROVAN{0}..{1}", Empresa.ToString("D3"), tabla)
       _MessageError = String.Format("Error al intentar insertar datos en empresa RENROVAN{0}.{1} - {2}", Empresa.ToString("D3"), tabla, ex.Message)
       Return False
+    Finally
+      bulk.Close()
     End Try
     If GlobalVars.NoExportar = False Then
       Log.Info("Inicio validar boletos duplicados bulk")

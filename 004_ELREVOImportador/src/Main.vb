@@ -73,14 +73,14 @@ Module Main
                 Case "-nc", "-no-clean"
                     GlobalVars.NoLimpiarTemp = True
                 Case "-l", "-top", "-limite"
-                    ' "-top 10" sets 10 and skips the value; without a numeric value the limit
+                    ' "-top 10" sets 10 and skips the value; without a whole number the limit
                     ' stays unset and the next word is parsed as an option.
-                    If i + 1 < Parametros.Length AndAlso IsNumeric(Parametros(i + 1)) Then
+                    If i + 1 < Parametros.Length AndAlso Integer.TryParse(Parametros(i + 1), Nothing) Then
                         GlobalVars.LimiteArchivos = Int32.Parse(Parametros(i + 1))
                         i += 1
                     End If
                 Case "-b", "-bulk"
-                    If i + 1 < Parametros.Length AndAlso IsNumeric(Parametros(i + 1)) Then
+                    If i + 1 < Parametros.Length AndAlso Integer.TryParse(Parametros(i + 1), Nothing) Then
                         GlobalVars.TamañoBulk = Int32.Parse(Parametros(i + 1))
                         i += 1
                     End If

@@ -193,13 +193,13 @@ Public Class frmPrincipal
 
         If TamañoBulk.HasValue Then
             Log.Debug("Se usa el tamaño de bulk por parámetro")
-            cantidadArchivosBulk = TamañoBulk.Value
+            If TamañoBulk.Value > 0 Then cantidadArchivosBulk = TamañoBulk.Value
         Else
             Try
-                ' Only a parameter value of 0 is replaced by 100. A size given by TamañoBulk is
-                ' used as is.
+                ' A parameter value of 0 or less is replaced by 100, and a size of 0 or less given by
+                ' TamañoBulk keeps 100.
                 cantidadArchivosBulk = Integer.Parse(oPam.Valor("SUBE_CANTIDAD_BULK", "N", Nothing))
-                If cantidadArchivosBulk = 0 Then cantidadArchivosBulk = 100
+                If cantidadArchivosBulk <= 0 Then cantidadArchivosBulk = 100
             Catch ex As Exception
                 Log.Debug(ex, "No se pudo leer el parámetro SUBE_CANTIDAD_BULK. Se utilizará el valor por defecto (100)")
             End Try
@@ -770,13 +770,13 @@ Public Class frmPrincipal
                 Log.Debug("Descomprimiendo Archivo GZ - {0}", Path.GetFileName(comf))
                 SetAccion(String.Format("Descomprimiendo Archivo GZ - {0}", Path.GetFileName(comf)))
                 Try
-                    Dim gzinput As New ICSharpCode.SharpZipLib.GZip.GZipInputStream(File.OpenRead(comf))
-                    ' The output name drops only the last extension. For example, x.bin.gz becomes
-                    ' x.bin in PENDIENTES.
-                    Using outfile As FileStream = File.Create(Path.Combine(pendientes, Path.GetFileNameWithoutExtension(comf)))
-                        ICSharpCode.SharpZipLib.Core.StreamUtils.Copy(gzinput, outfile, New Byte(4095) {})
+                    Using gzinput As New ICSharpCode.SharpZipLib.GZip.GZipInputStream(File.OpenRead(comf))
+                        ' The output name drops only the last extension. For example, x.bin.gz becomes
+                        ' x.bin in PENDIENTES.
+                        Using outfile As FileStream = File.Create(Path.Combine(pendientes, Path.GetFileNameWithoutExtension(comf)))
+                            ICSharpCode.SharpZipLib.Core.StreamUtils.Copy(gzinput, outfile, New Byte(4095) {})
+                        End Using
                     End Using
-                    gzinput.Close()
                     MoverArchivo(comf, destino)
                 Catch ex As Exception
                     Log.Error(ex, "Error al descomprimir archivo {0}", comf)
