@@ -321,7 +321,7 @@ Friend Class Registro75
         Dim _dtsn As Integer = Read4(byteData, start)
         Dim _fecha As DateTime = ReadDate(byteData, start)
         Dim _cardIssuerID As Integer = Read2(byteData, start)
-        Dim _samInternalSerialNumber As String = Read8(byteData, start)
+        Dim _samInternalSerialNumber As Long = Read8(byteData, start)
         Dim _purseIssuer As Integer = Read2(byteData, start)
         Dim _purseID As Integer = Read1(byteData, start)
         Dim _transactionType As Integer = Read1(byteData, start)
