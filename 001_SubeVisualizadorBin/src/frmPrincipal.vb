@@ -148,11 +148,11 @@ Public Class frmPrincipal
                         If subnode.Text.StartsWith("DTSN") Then
                             ' Long.Parse skips the space after the colon, but it throws if the
                             ' text is not a whole number.
-                            Dim vTexto = Long.Parse(subnode.Text.Substring(subnode.Text.IndexOf(":") + 1))
+                            Dim dtsnNodo = Long.Parse(subnode.Text.Substring(subnode.Text.IndexOf(":") + 1))
                             ' Records without a DTSN child keep their previous colour. If several
                             ' records match, all are highlighted and the view scrolls to the last
                             ' one.
-                            If vTexto = frmFind.DTSN Then
+                            If dtsnNodo = frmFind.DTSN Then
                                 nodoFind = nodo
                                 nodo.BackColor = Color.GreenYellow
                             Else
