@@ -69,11 +69,11 @@ Public Class frmPrincipal
     End Sub
 
     Private Function cargarConfiguracion() As Boolean
-        Dim conigIniExists As Boolean = File.Exists(Application.StartupPath & "\RENROVAN.ini")
+        Dim configIniExists As Boolean = File.Exists(Application.StartupPath & "\RENROVAN.ini")
         Dim configDatExists As Boolean = File.Exists(Application.StartupPath & "\RENROVAN.dat")
 
-        If conigIniExists OrElse configDatExists Then
-            If conigIniExists AndAlso Not configDatExists Then
+        If configIniExists OrElse configDatExists Then
+            If configIniExists AndAlso Not configDatExists Then
                 MigrarConfig()
             End If
 
