@@ -39,7 +39,7 @@ Public Class frmPrincipal
     Private totalRojos As Integer = 0
     Private totalAmarillos As Integer = 0
     Private totales As Integer = 0
-    Private XcelApp As Excel.ApplicationClass
+    Private ExcelApp As Excel.ApplicationClass
 
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-AR")
@@ -54,7 +54,7 @@ Public Class frmPrincipal
         pickerHasta.Value = Today.Date
         pickerDesde.Value = Today.Date
         Try
-            XcelApp = New Excel.ApplicationClass
+            ExcelApp = New Excel.ApplicationClass
         Catch ex As Exception
             SetBtnExportar(False)
             Dim toolTip1 As New ToolTip
@@ -320,7 +320,7 @@ Public Class frmPrincipal
             MessageBox.Show("La tabla se encuentra vacía", "Exportar", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
-        Dim wb As Excel.Workbook = XcelApp.Application.Workbooks.Add()
+        Dim wb As Excel.Workbook = ExcelApp.Application.Workbooks.Add()
         Dim ws As Excel.Worksheet = CType(wb.Worksheets(1), Excel.Worksheet)
 
         Dim columnas As Integer = TablaExport.ColumnCount
@@ -354,7 +354,7 @@ Public Class frmPrincipal
 
         ws.Columns.AutoFit()
 
-        XcelApp.Visible = True
+        ExcelApp.Visible = True
     End Sub
 
     Private Sub AgregarFila(ByVal NombreBin As String, ByVal FechaDesde As DateTime, ByVal FechaHasta As DateTime, Optional ByVal TipoFecha As TipoComparacion = TipoComparacion.FECHA_BIN)
