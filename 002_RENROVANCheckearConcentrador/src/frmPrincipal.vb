@@ -275,7 +275,7 @@ Public Class frmPrincipal
                 Next
             End Using
         Catch ex As Net.Sockets.SocketException
-            If ex.NativeErrorCode = 11001 Then
+            If ex.NativeErrorCode = Net.Sockets.SocketError.HostNotFound Then
                 MessageBox.Show("No se encuentra el host " & concDireccion, "Error de red", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Else
                 MessageBox.Show(ex.Message, "Error de red", MessageBoxButtons.OK, MessageBoxIcon.Error)
