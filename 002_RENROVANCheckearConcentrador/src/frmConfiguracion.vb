@@ -115,7 +115,7 @@ Public Class frmConfiguracion
     End Sub
 
     Private Function GuardarConfig(ByVal con As frmPrincipal.Concentrador) As Boolean
-        Dim stream As System.IO.StreamReader
+        Dim lector As System.IO.StreamReader
         Try
             Dim crypto As New WINDAZ4.EncriptacionLogica
 
@@ -129,9 +129,9 @@ Public Class frmConfiguracion
 
 
             If File.Exists(archCrypt) Then
-                crypto.EncryptOrDecryptFile(archCrypt, stream, crypto.CreateKey("<ENCRYPTION_KEY>"), crypto.CreateIV("<ENCRYPTION_KEY>"), EncriptacionLogica.CryptoAction.ActionDecrypt, False)
-                conf.Load(stream.BaseStream)
-                stream.Close()
+                crypto.EncryptOrDecryptFile(archCrypt, lector, crypto.CreateKey("<ENCRYPTION_KEY>"), crypto.CreateIV("<ENCRYPTION_KEY>"), EncriptacionLogica.CryptoAction.ActionDecrypt, False)
+                conf.Load(lector.BaseStream)
+                lector.Close()
             Else
                 conf.AddConfig("GENERALES")
             End If
@@ -139,8 +139,8 @@ Public Class frmConfiguracion
             conf.Configs("GENERALES").Set("CANTIDAD", If(esNuevo, Me.ddlConcentrador.Items.Count + 1, Me.ddlConcentrador.Items.Count))
             ' Editing requires the CONCENTRADOR section for this Numero to already exist in the
             ' loaded file.
-            Dim con1 As IConfig = If(esNuevo, conf.AddConfig("CONCENTRADOR" & con.Numero), conf.Configs("CONCENTRADOR" & con.Numero))
-            With con1
+            Dim seccion As IConfig = If(esNuevo, conf.AddConfig("CONCENTRADOR" & con.Numero), conf.Configs("CONCENTRADOR" & con.Numero))
+            With seccion
                 .Set("NOMBRE", con.Nombre)
                 .Set("USUARIO", con.Usuario)
                 .Set("PASSWORD", con.Password)
@@ -165,9 +165,9 @@ Public Class frmConfiguracion
             ' Zero bytes are dropped before the buffer is encrypted.
             buff = buff.Where(Function(x) x > 0).ToArray
 
-            Dim H As New FileStream(archTempCrypt, FileMode.OpenOrCreate)
-            H.Write(buff, 0, buff.Length)
-            H.Close()
+            Dim salida As New FileStream(archTempCrypt, FileMode.OpenOrCreate)
+            salida.Write(buff, 0, buff.Length)
+            salida.Close()
             r.Close()
 
             ' The old encrypted file is removed so the output is written fresh.
