@@ -77,13 +77,13 @@ Public Class frmPrincipal
                 MigrarConfig()
             End If
 
-            Dim cr As New EncriptacionLogica
-            Dim tr As IO.StreamReader
-            cr.EncryptOrDecryptFile(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RENROVAN.dat"), tr, _
-                                    cr.CreateKey("<ENCRYPTION_KEY>"), cr.CreateIV("<ENCRYPTION_KEY>"), EncriptacionLogica.CryptoAction.ActionDecrypt, False)
+            Dim crypto As New EncriptacionLogica
+            Dim lector As IO.StreamReader
+            crypto.EncryptOrDecryptFile(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RENROVAN.dat"), lector, _
+                                    crypto.CreateKey("<ENCRYPTION_KEY>"), crypto.CreateIV("<ENCRYPTION_KEY>"), EncriptacionLogica.CryptoAction.ActionDecrypt, False)
 
-            Dim source As New Nini.Config.IniConfigSource(tr.BaseStream)
-            tr.Close()
+            Dim source As New Nini.Config.IniConfigSource(lector.BaseStream)
+            lector.Close()
             source.CaseSensitive = False
             source.AutoSave = False
 
@@ -125,7 +125,7 @@ Public Class frmPrincipal
     End Function
 
     Private Sub MigrarConfig()
-        Dim cr As New EncriptacionLogica
+        Dim crypto As New EncriptacionLogica
         Dim archivo_in As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RENROVAN.ini")
         Dim archivo_temp As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RENROVAN_temp.ini")
         Dim archivo_out As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RENROVAN.dat")
@@ -135,7 +135,7 @@ Public Class frmPrincipal
         streamWriter.Close()
         streamReader.Close()
 
-        cr.EncryptOrDecryptFile(archivo_temp, archivo_out, cr.CreateKey("<ENCRYPTION_KEY>"), cr.CreateIV("<ENCRYPTION_KEY>"), EncriptacionLogica.CryptoAction.ActionEncrypt, False)
+        crypto.EncryptOrDecryptFile(archivo_temp, archivo_out, crypto.CreateKey("<ENCRYPTION_KEY>"), crypto.CreateIV("<ENCRYPTION_KEY>"), EncriptacionLogica.CryptoAction.ActionEncrypt, False)
         File.Delete(archivo_in)
         File.Delete(archivo_temp)
     End Sub
