@@ -14,7 +14,7 @@ Friend Class Registro33
     ''' Byte 1 of the record holds the version. Every version is accepted, so the Return False
     ''' branch after this call in both Leer overloads never runs for this type.
     ''' </summary>
-    Protected Overrides Function VerificarVersion(ByVal byteData As Byte(), ByVal start As Integer) As [Boolean]
+    Protected Overrides Function VerificarVersion(ByVal byteData As Byte(), ByVal start As Integer) As Boolean
         Me._Version = CShort(Me.Read1(byteData, start + 1))
         Return True
     End Function
@@ -23,7 +23,7 @@ Friend Class Registro33
     ''' ArchivoBinario overload. Any exception while decoding or storing is caught. The method
     ''' then returns False, and _MessageError holds the start value and the exception text.
     ''' </summary>
-    Protected Friend Overrides Function Leer(ByRef fileData As ArchivoBinario, ByVal byteData As Byte(), ByVal start As Integer) As [Boolean]
+    Protected Friend Overrides Function Leer(ByRef fileData As ArchivoBinario, ByVal byteData As Byte(), ByVal start As Integer) As Boolean
         Try
             Dim fecha As DateTime
 
@@ -136,7 +136,7 @@ Friend Class Registro33
     ''' date, bus, branch, company and line from fileData. The per-date counters are
     ''' RegistrosFecha with Error15 and Error36.
     ''' </summary>
-    Protected Friend Overrides Function Leer(ByRef fileData As FileDataView, ByVal byteData As Byte(), ByVal start As Integer) As [Boolean]
+    Protected Friend Overrides Function Leer(ByRef fileData As FileDataView, ByVal byteData As Byte(), ByVal start As Integer) As Boolean
         Try
             Dim fecha As DateTime
 

@@ -13,12 +13,12 @@ Friend Class Registro38
     ''' <summary>
     ''' Byte 1 holds the version. Every version is accepted.
     ''' </summary>
-    Protected Overrides Function VerificarVersion(ByVal byteData As Byte(), ByVal start As Integer) As [Boolean]
+    Protected Overrides Function VerificarVersion(ByVal byteData As Byte(), ByVal start As Integer) As Boolean
         Me._Version = CShort(Me.Read1(byteData, start + 1))
         Return True
     End Function
 
-    Protected Friend Overrides Function Leer(ByRef fileData As ArchivoBinario, ByVal byteData As Byte(), ByVal start As Integer) As [Boolean]
+    Protected Friend Overrides Function Leer(ByRef fileData As ArchivoBinario, ByVal byteData As Byte(), ByVal start As Integer) As Boolean
         If False = Me.VerificarVersion(byteData, start) Then
             Return False
         End If
@@ -44,7 +44,7 @@ Friend Class Registro38
     ''' <summary>
     ''' FileDataView overload. It behaves the same but counts into RegistrosFecha.
     ''' </summary>
-    Protected Friend Overrides Function Leer(ByRef fileData As FileDataView, ByVal byteData As Byte(), ByVal start As Integer) As [Boolean]
+    Protected Friend Overrides Function Leer(ByRef fileData As FileDataView, ByVal byteData As Byte(), ByVal start As Integer) As Boolean
         If False = Me.VerificarVersion(byteData, start) Then
             Return False
         End If
