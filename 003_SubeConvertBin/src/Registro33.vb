@@ -84,18 +84,16 @@ Friend Class Registro33
                 registros = New RegistrosFecha2(fecha.Date)
                 fileData.RegistrosPorFecha.Add(registros)
             End If
-            ' The cast throws if the matching entry is of another type. The catch then returns
-            ' False, although the row was already added.
-            CType(registros, RegistrosFecha2).Registros += 1
+            registros.Registros += 1
             ' Only codes 15 and 16 are tallied, each in a file-wide and a per-date counter.
             ' Code 16 goes to the Error36 counters. Any other code counts only in Registros.
             Select Case rejectionCode
                 Case 15
                     fileData.RegistrosError15 += 1
-                    CType(registros, RegistrosFecha2).RegistrosError15 += 1
+                    registros.RegistrosError15 += 1
                 Case 16
                     fileData.RegistrosError36 += 1
-                    CType(registros, RegistrosFecha2).RegistrosError36 += 1
+                    registros.RegistrosError36 += 1
             End Select
 
             ' Holds all decoded fields, including those never written to the table. It
@@ -197,16 +195,14 @@ Friend Class Registro33
                 registros = New RegistrosFecha(fecha.Date)
                 fileData.RegistrosPorFecha.Add(registros)
             End If
-            ' As in the other overload, this cast throws if the matching entry is of another
-            ' type, and the catch returns False after the row was added.
-            CType(registros, RegistrosFecha).Registros += 1
+            registros.Registros += 1
             Select Case rejectionCode
                 Case 15
                     fileData.cantidadRegistrosError15 += 1
-                    CType(registros, RegistrosFecha).Error15 += 1
+                    registros.Error15 += 1
                 Case 16
                     fileData.cantidadRegistrosError36 += 1
-                    CType(registros, RegistrosFecha).Error36 += 1
+                    registros.Error36 += 1
             End Select
 
             Dim r As New RegistroVisualizador33()

@@ -38,7 +38,7 @@ Friend Class Registro34
             registros = New RegistrosFecha2(fecha.Date)
             fileData.RegistrosPorFecha.Add(registros)
         End If
-        CType(registros, RegistrosFecha2).Registros += 1
+        registros.Registros += 1
 
         Dim rowVentasTransacciones = fileData.TablaVentasTransacciones.NewRow()
         rowVentasTransacciones("Archivo") = fileData.Archivo
@@ -86,7 +86,7 @@ Friend Class Registro34
             registros = New RegistrosFecha(fecha.Date)
             fileData.RegistrosPorFecha.Add(registros)
         End If
-        CType(registros, RegistrosFecha).Registros += 1
+        registros.Registros += 1
 
         Dim rowFileTransactionData = fileData.TableFileTransactionData.NewRow()
         rowFileTransactionData("C_ARCHIVO") = fileData.Archivo

@@ -31,7 +31,7 @@ Friend Class Registro38
             registros = New RegistrosFecha2(fecha.Date)
             fileData.RegistrosPorFecha.Add(registros)
         End If
-        CType(registros, RegistrosFecha2).Registros += 1
+        registros.Registros += 1
 
         ' DTSN is never set for this type, so the viewer keeps its default of 0.
         Me._RegistroVisualizador = New RegistroVisualizador38()
@@ -57,7 +57,7 @@ Friend Class Registro38
             registros = New RegistrosFecha(fecha.Date)
             fileData.RegistrosPorFecha.Add(registros)
         End If
-        CType(registros, RegistrosFecha).Registros += 1
+        registros.Registros += 1
 
         Me._RegistroVisualizador = New RegistroVisualizador38()
         Me._RegistroVisualizador.RECORD_VERSION = CStr(Me._Version)
