@@ -23,11 +23,9 @@ Friend Class Registro34
             Return False
         End If
 
-        ' The DWORD is turned to text and parsed. Integer.Parse throws OverflowException for
-        ' values above 2147483647, and this method has no catch.
-        Dim dtsn As Integer = Integer.Parse(CStr(Me.ReadDWORD(byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5))))
+        Dim dtsn As Integer = Me.ReadDWORD(byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5))
         Dim fecha As DateTime = Me.ReadDate(byteData(start + 6), byteData(start + 7), byteData(start + 8), byteData(start + 9))
-        Dim cardSerialNumber As Integer = Integer.Parse(CStr(Me.ReadDWORD(byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17))))
+        Dim cardSerialNumber As Integer = Me.ReadDWORD(byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17))
         ' The seven bytes from start+19 to start+25 form the internal serial number.
         Dim cardInternalSerialNumber As String = Me.ReadByte7(byteData(start + 19), byteData(start + 20), byteData(start + 21), byteData(start + 22), byteData(start + 23), byteData(start + 24), byteData(start + 25))
 
@@ -75,9 +73,9 @@ Friend Class Registro34
             Return False
         End If
 
-        Dim dtsn As Integer = Integer.Parse(CStr(Me.ReadDWORD(byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5))))
+        Dim dtsn As Integer = Me.ReadDWORD(byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5))
         Dim fecha As DateTime = Me.ReadDate(byteData(start + 6), byteData(start + 7), byteData(start + 8), byteData(start + 9))
-        Dim cardSerialNumber As Integer = Integer.Parse(CStr(Me.ReadDWORD(byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17))))
+        Dim cardSerialNumber As Integer = Me.ReadDWORD(byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17))
         Dim cardInternalSerialNumber As String = Me.ReadByte7(byteData(start + 19), byteData(start + 20), byteData(start + 21), byteData(start + 22), byteData(start + 23), byteData(start + 24), byteData(start + 25))
 
         Dim registros = (From c In fileData.RegistrosPorFecha
