@@ -101,7 +101,7 @@ Inherits RegistroSube
             fileData.VersionLine = lineVersion
 
             'Obtiene la versiones del primer registro
-            If deviceFunction = 1 Then
+            If deviceFunction = RegistroSube.DeviceFunction.Validador Then
                 ' Validator fields are filled only when deviceFunction is 1, the code
                 ' DEVICE_FUNCTION_DES labels as the validator. For any other device function they
                 ' keep whatever they held before. Proveedor and Marca both take deviceSupplier.
@@ -252,7 +252,7 @@ Inherits RegistroSube
             fileData.versionLine = lineVersion
 
             'Obtiene la versiones del primer registro
-            If deviceFunction = 1 Then
+            If deviceFunction = RegistroSube.DeviceFunction.Validador Then
                 fileData.validadorNumeroSerie = deviceSerialNumber
                 fileData.validadorProveedor = deviceSupplier
                 fileData.validadorMarca = deviceSupplier

@@ -95,7 +95,7 @@ Friend Class Registro213
         ' 1 is the keypad, 2 the card reader, 4 GPS, 5 GPRS and 12 the mounting kit. A later
         ' record with the same function code overwrites the earlier values.
         Select Case registro_function
-            Case 1
+            Case FuncionDispositivoExterno.Teclado
                 fileData.Teclado.NumeroSerie = registro_number
                 fileData.Teclado.Proveedor = registro_supplier
                 fileData.Teclado.Marca = registro_brand
@@ -103,7 +103,7 @@ Friend Class Registro213
                 fileData.Teclado.VersionBoot = registro_bootVersion
                 fileData.Teclado.VersionApp = registro_appVersion
                 fileData.Teclado.VersionConfig = registro_configVersion
-            Case 2
+            Case FuncionDispositivoExterno.LectorGrabador
                 fileData.LectoGrabador.NumeroSerie = registro_number
                 fileData.LectoGrabador.Proveedor = registro_supplier
                 fileData.LectoGrabador.Marca = registro_brand
@@ -113,8 +113,8 @@ Friend Class Registro213
                 fileData.LectoGrabador.VersionConfig = registro_configVersion
             ' In Visual Basic an empty Case does not fall through, so code 3 stores nothing, like
             ' any unlisted code. The record is still counted and shown.
-            Case 3
-            Case 4
+            Case FuncionDispositivoExterno.Modulo_WiFi
+            Case FuncionDispositivoExterno.Modulo_GPS
                 fileData.Gps.NumeroSerie = registro_number
                 fileData.Gps.Proveedor = registro_supplier
                 fileData.Gps.Marca = registro_brand
@@ -122,7 +122,7 @@ Friend Class Registro213
                 fileData.Gps.VersionBoot = registro_bootVersion
                 fileData.Gps.VersionApp = registro_appVersion
                 fileData.Gps.VersionConfig = registro_configVersion
-            Case 5
+            Case FuncionDispositivoExterno.Modulo_GSM_GPRS
                 fileData.Gprs.NumeroSerie = registro_number
                 fileData.Gprs.Proveedor = registro_supplier
                 fileData.Gprs.Marca = registro_brand
@@ -130,7 +130,7 @@ Friend Class Registro213
                 fileData.Gprs.VersionBoot = registro_bootVersion
                 fileData.Gprs.VersionApp = registro_appVersion
                 fileData.Gprs.VersionConfig = registro_configVersion
-            Case 12
+            Case FuncionDispositivoExterno.Mounting_Kit
                 fileData.MountingKit.NumeroSerie = registro_number
                 fileData.MountingKit.Proveedor = registro_supplier
                 fileData.MountingKit.Marca = registro_brand
@@ -223,7 +223,7 @@ Friend Class Registro213
         ' Same function codes as the other overload. Code 3 and unlisted codes store no device
         ' data.
         Select Case registro_function
-            Case 1
+            Case FuncionDispositivoExterno.Teclado
                 fileData.tecladoNumeroSerie = registro_number
                 fileData.tecladoProveedor = registro_supplier
                 fileData.tecladoMarca = registro_brand
@@ -231,7 +231,7 @@ Friend Class Registro213
                 fileData.tecladoBootVersion = registro_bootVersion
                 fileData.tecladoAppVersion = registro_appVersion
                 fileData.tecladoConfigurationVersion = registro_configVersion
-            Case 2
+            Case FuncionDispositivoExterno.LectorGrabador
                 fileData.lectoGrabadorNumeroSerie = registro_number
                 fileData.lectoGrabadorProveedor = registro_supplier
                 fileData.lectoGrabadorMarca = registro_brand
@@ -239,8 +239,8 @@ Friend Class Registro213
                 fileData.lectoGrabadorBootVersion = registro_bootVersion
                 fileData.lectoGrabadorAppVersion = registro_appVersion
                 fileData.lectoGrabadorConfigurationVersion = registro_configVersion
-            Case 3
-            Case 4
+            Case FuncionDispositivoExterno.Modulo_WiFi
+            Case FuncionDispositivoExterno.Modulo_GPS
                 fileData.gpsNumeroSerie = registro_number
                 fileData.gpsProveedor = registro_supplier
                 fileData.gpsMarca = registro_brand
@@ -248,7 +248,7 @@ Friend Class Registro213
                 fileData.gpsBootVersion = registro_bootVersion
                 fileData.gpsAppVersion = registro_appVersion
                 fileData.gpsConfigurationVersion = registro_configVersion
-            Case 5
+            Case FuncionDispositivoExterno.Modulo_GSM_GPRS
                 fileData.gprsNumeroSerie = registro_number
                 fileData.gprsProveedor = registro_supplier
                 fileData.gprsMarca = registro_brand
@@ -256,7 +256,7 @@ Friend Class Registro213
                 fileData.gprsBootVersion = registro_bootVersion
                 fileData.gprsAppVersion = registro_appVersion
                 fileData.gprsConfigurationVersion = registro_configVersion
-            Case 12
+            Case FuncionDispositivoExterno.Mounting_Kit
                 fileData.mountingKitNumeroSerie = registro_number
                 fileData.mountingKitProveedor = registro_supplier
                 fileData.mountingKitMarca = registro_brand
