@@ -106,13 +106,13 @@ Friend Class Registro161
             If Not Me.VerificarVersion(byteData, start) Then
                 Return False
             End If
-            Dim dtsn As Int32 = Int32.Parse(ReadDWORD(byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5)))
+            Dim dtsn As Int32 = ReadDWORD(byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5))
             Dim fecha As Date = ReadDate(byteData(start + 6), byteData(start + 7), byteData(start + 8), byteData(start + 9))
-            Dim cardSerialNumber As Int32 = Int32.Parse(ReadDWORD(byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17)))
+            Dim cardSerialNumber As Int32 = ReadDWORD(byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17))
             Dim cardInterSerialNumber As String = ReadByte7(byteData(start + 19), byteData(start + 20), byteData(start + 21), byteData(start + 22), byteData(start + 23), byteData(start + 24), byteData(start + 25))
-            ' The operator id is at bytes 44-47. A parse failure in any of these four reads is
+            ' The operator id is at bytes 44-47. A failure in any of these four reads is
             ' reported with the record's start offset, which is unchanged in this overload.
-            Dim operatorId As Int32 = Int32.Parse(ReadDWORD(byteData(start + 44), byteData(start + 45), byteData(start + 46), byteData(start + 47)))
+            Dim operatorId As Int32 = ReadDWORD(byteData(start + 44), byteData(start + 45), byteData(start + 46), byteData(start + 47))
 
             If operatorId <> 0 Then fileData.Legajo = operatorId
 

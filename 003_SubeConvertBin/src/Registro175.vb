@@ -15,10 +15,10 @@ Friend Class Registro175
   ''' message and rejects the record.
   ''' </summary>
   Protected Overrides Function VerificarVersion(byteData As Byte(), start As Integer) As Boolean
-    Dim v As Integer = Integer.Parse(ReadBYTE({byteData(start + 1)}))
-    Me._Version = v
-    If (v <> 3) Then
-      Me._MessageError = String.Concat("El registro 175 en la posición ", start, " leído tiene una versión no soportada (", v, ")")
+    Dim version As Integer = ReadBYTE({byteData(start + 1)})
+    Me._Version = version
+    If (version <> 3) Then
+      Me._MessageError = String.Concat("El registro 175 en la posición ", start, " leído tiene una versión no soportada (", version, ")")
       Return False
     End If
     Return True

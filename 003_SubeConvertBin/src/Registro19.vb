@@ -32,11 +32,10 @@ Friend Class Registro19
                 Return False
             End If
             ' Layout relative to start: DTSN in bytes 2-5, date in 6-9, card serial in 14-17,
-            ' internal serial in 19-25. Bytes 10-13 and 18 are skipped. Int32.Parse throws on a
-            ' non-numeric or out-of-range string, and the Catch turns that into False.
-            Dim dtsn As Int32 = Int32.Parse(ReadDWORD(byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5)))
+            ' internal serial in 19-25. Bytes 10-13 and 18 are skipped.
+            Dim dtsn As Int32 = ReadDWORD(byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5))
             Dim fecha As Date = ReadDate(byteData(start + 6), byteData(start + 7), byteData(start + 8), byteData(start + 9))
-            Dim cardSerialNumber As Int32 = Int32.Parse(ReadDWORD(byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17)))
+            Dim cardSerialNumber As Int32 = ReadDWORD(byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17))
             Dim cardInterSerialNumber As String = ReadByte7(byteData(start + 19), byteData(start + 20), byteData(start + 21), byteData(start + 22), byteData(start + 23), byteData(start + 24), byteData(start + 25))
 
             Dim r As DataRow = fileData.TablaVentasTransacciones.NewRow
@@ -87,9 +86,9 @@ Friend Class Registro19
             If Not Me.VerificarVersion(byteData, start) Then
                 Return False
             End If
-            Dim dtsn As Int32 = Int32.Parse(ReadDWORD(byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5)))
+            Dim dtsn As Int32 = ReadDWORD(byteData(start + 2), byteData(start + 3), byteData(start + 4), byteData(start + 5))
             Dim fecha As Date = ReadDate(byteData(start + 6), byteData(start + 7), byteData(start + 8), byteData(start + 9))
-            Dim cardSerialNumber As Int32 = Int32.Parse(ReadDWORD(byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17)))
+            Dim cardSerialNumber As Int32 = ReadDWORD(byteData(start + 14), byteData(start + 15), byteData(start + 16), byteData(start + 17))
             Dim cardInterSerialNumber As String = ReadByte7(byteData(start + 19), byteData(start + 20), byteData(start + 21), byteData(start + 22), byteData(start + 23), byteData(start + 24), byteData(start + 25))
 
             Dim r As DataRow = fileData.TableFileTransactionData.NewRow

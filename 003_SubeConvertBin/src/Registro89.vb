@@ -15,9 +15,7 @@ Class Registro89
         'en la transacción (Batch).
 
         Dim version As Integer
-        ' Integer.Parse throws if the text is not a whole number. Leer calls this inside its Try,
-        ' so the error ends up in _MessageError.
-        version = Integer.Parse(ReadBYTE({byteData(start + 1)}))
+        version = ReadBYTE({byteData(start + 1)})
         _Version = version
 
         ' Sets _Size as a side effect: version 2 is 20 bytes, version 3 is 22. Any other version

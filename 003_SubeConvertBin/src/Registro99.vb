@@ -17,9 +17,8 @@ Class Registro99
     Protected Overrides Function VerificarVersion(byteData() As Byte, start As Integer) As Boolean
 
         Dim version As Integer
-        ' Integer.Parse throws on text that is not a whole number, and the index throws on a
-        ' buffer too short for offset 1. Leer runs this inside its Try.
-        version = Integer.Parse(ReadBYTE({byteData(start + 1)}))
+        ' The index throws on a buffer too short for offset 1. Leer runs this inside its Try.
+        version = ReadBYTE({byteData(start + 1)})
         _Version = version
 
         Select Case version

@@ -205,20 +205,18 @@ Friend Class Registro71
     End Sub
 
     Protected Overrides Function VerificarVersion(ByVal byteData() As Byte, ByVal start As Integer) As Boolean
-        ' Integer.Parse throws instead of returning False when the text is not a number. A
-        ' malformed version byte therefore surfaces as an exception, not through _MessageError.
-        Dim x As Integer = Integer.Parse(ReadBYTE(New Byte() {byteData(start + 1)}))
-        _Version = x
+        Dim version As Integer = ReadBYTE(New Byte() {byteData(start + 1)})
+        _Version = version
 
 
         ' This record accepts versions 6 to 9 and maps them to the same lengths record 70 uses for
         ' 1 to 4. Those are 114, 118, and 128 for both 8 and 9.
-        Select Case x
+        Select Case version
             Case 6 : _Size = 114
             Case 7 : _Size = 118
             Case 8, 9 : _Size = 128
             Case Else
-                _MessageError = "El registro 71 en la posición " & start & " leído tiene una versión no soportada (" & x & ")"
+                _MessageError = "El registro 71 en la posición " & start & " leído tiene una versión no soportada (" & version & ")"
                 Return False
         End Select
 
