@@ -32,7 +32,7 @@ Friend Class Registro175
         ' Skips the two header bytes. Each ReadN call below moves start past what it read, so the
         ' calls must stay in layout order.
         start += 2
-        Dim cardSerialNumber As Integer = Me.Read4(byteData, start)
+        Dim dtsn As Integer = Me.Read4(byteData, start)
         Dim fecha As DateTime = Me.ReadDate(byteData, start)
         Dim type As Integer = Me.Read1(byteData, start)
         ' One byte between TYPE and the serial number is skipped.
@@ -50,7 +50,7 @@ Friend Class Registro175
         If (longitud < -180 OrElse longitud > 180) Then longitud = 0
 
         Dim cambioSeccion As New CambiosSeccion2()
-        cambioSeccion.DTSN = cardSerialNumber
+        cambioSeccion.DTSN = dtsn
         cambioSeccion.Fecha = fecha
         cambioSeccion.Ramal = fileData.RamalAbierto.Value
         cambioSeccion.Linea = fileData.Linea
@@ -106,7 +106,7 @@ Friend Class Registro175
 
         Dim registro As New RegistroVisualizador175()
         registro.RECORD_VERSION = Me._Version
-        registro.DTSN = cardSerialNumber
+        registro.DTSN = dtsn
         registro.FECHA = fecha
         registro.CARD_SERIAL_NUMBER = serialNumber
         registro.TYPE = type
@@ -138,7 +138,7 @@ Friend Class Registro175
         Return False
       Else
         start += 2
-        Dim cardSerialNumber As Integer = Me.Read4(byteData, start)
+        Dim dtsn As Integer = Me.Read4(byteData, start)
         Dim fecha As DateTime = Me.ReadDate(byteData, start)
         Dim type As Integer = Me.Read1(byteData, start)
         start += 1
@@ -210,7 +210,7 @@ Friend Class Registro175
 
         Dim registro As New RegistroVisualizador175()
         registro.RECORD_VERSION = Me._Version
-        registro.DTSN = cardSerialNumber
+        registro.DTSN = dtsn
         registro.FECHA = fecha
         registro.CARD_SERIAL_NUMBER = serialNumber
         registro.TYPE = type
