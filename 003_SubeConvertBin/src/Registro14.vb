@@ -47,7 +47,7 @@ Friend Class Registro14
         Dim fechaEvento As Date = ReadDate(byteData, start)
         Dim lineaId As Integer
         Dim ramalId As Integer
-        Dim operacorId As Integer
+        Dim operadorId As Integer
         Dim servicioId As Integer
         Dim deviceBrand As Integer
         Dim deviceFunction As Integer
@@ -66,7 +66,7 @@ Friend Class Registro14
         If _Version = 2 Then
             lineaId = Read2(byteData, start) 'LM_ID
             ramalId = Read2(byteData, start) 'LD_ID
-            operacorId = Read4(byteData, start)     'OPERATOR_ID
+            operadorId = Read4(byteData, start)     'OPERATOR_ID
             servicioId = Read4(byteData, start)     'SERVICE_ID
             deviceBrand = Read1(byteData, start)    'DEVICE_BRAND
             deviceFunction = Read1(byteData, start) 'DEVICE_FUNCTION
@@ -140,7 +140,7 @@ Friend Class Registro14
             oRegistro14_V2.LAST_4_PAN = last4Pan
             oRegistro14_V2.LM_ID = lineaId
             oRegistro14_V2.LD_ID = ramalId
-            oRegistro14_V2.OPERATOR_ID = operacorId
+            oRegistro14_V2.OPERATOR_ID = operadorId
             oRegistro14_V2.SERVICE_ID = servicioId
             oRegistro14_V2.DEVICE_BRAND = deviceBrand
             oRegistro14_V2.DEVICE_FUNCTION = deviceFunction
