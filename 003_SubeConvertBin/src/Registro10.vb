@@ -146,40 +146,40 @@ Friend Class Registro10
             End If
             Rf.Registros += 1
 
-            Dim row__1 As DataRow = fileData.TablaVentasDetalle.NewRow
-            row__1("Archivo") = fileData.Archivo
-            row__1("Dispositivo") = fileData.Dispositivo
-            row__1("DTSN") = DTSN
-            row__1("FechaHoraEvento") = FECHA
-            row__1("TipoTransaccion") = 10
-            row__1("TarjetaExterno") = MOBILE_DEVICE_HW_ID
-            row__1("TarjetaInterno") = MOBILE_DEVICE_HW_ID
-            row__1("Atributo") = 0
-            row__1("CheckIn") = CHECK_IN
-            row__1("CheckOut") = CHECK_OUT
-            row__1("ReglaTarifa") = DBNull.Value
-            row__1("ReglaTarifaExtendida") = DBNull.Value
+            Dim row As DataRow = fileData.TablaVentasDetalle.NewRow
+            row("Archivo") = fileData.Archivo
+            row("Dispositivo") = fileData.Dispositivo
+            row("DTSN") = DTSN
+            row("FechaHoraEvento") = FECHA
+            row("TipoTransaccion") = 10
+            row("TarjetaExterno") = MOBILE_DEVICE_HW_ID
+            row("TarjetaInterno") = MOBILE_DEVICE_HW_ID
+            row("Atributo") = 0
+            row("CheckIn") = CHECK_IN
+            row("CheckOut") = CHECK_OUT
+            row("ReglaTarifa") = DBNull.Value
+            row("ReglaTarifaExtendida") = DBNull.Value
             ' VB's / returns Double, so 2550 cents becomes 25.5, not 25.
-            row__1("TarifaMarcada") = FARE_VALUE / 100
-            row__1("DescuentoIntegracion") = 0
-            row__1("DescuentoTotal") = 0
-            row__1("Tarifa") = Tarifa / 100
-            row__1("Interno") = fileData.Interno
-            row__1("Linea") = LM_ID
-            row__1("Ramal") = LD_ID
-            row__1("Latitud") = fileData.UltimaLatitud
-            row__1("Longitud") = fileData.UltimaLongitud
-            row__1("Seccion") = fileData.SeccionActual
-            row__1("Sentido") = fileData.SentidoActual
-            row__1("NumeroViaje") = 1
+            row("TarifaMarcada") = FARE_VALUE / 100
+            row("DescuentoIntegracion") = 0
+            row("DescuentoTotal") = 0
+            row("Tarifa") = Tarifa / 100
+            row("Interno") = fileData.Interno
+            row("Linea") = LM_ID
+            row("Ramal") = LD_ID
+            row("Latitud") = fileData.UltimaLatitud
+            row("Longitud") = fileData.UltimaLongitud
+            row("Seccion") = fileData.SeccionActual
+            row("Sentido") = fileData.SentidoActual
+            row("NumeroViaje") = 1
             ' If with a DBNull alternative yields Object, so a missing shift or service is stored
             ' as a database null rather than 0.
-            row__1("IdTurno") = If(fileData.IdTurno.HasValue, fileData.IdTurno.Value, DBNull.Value)
-            row__1("IdServicio") = If(fileData.IdServicio.HasValue, fileData.IdServicio.Value, DBNull.Value)
-            row__1("Duplicado") = False
-            ' Only the values are copied into a new row, and row__1 itself stays detached from the
+            row("IdTurno") = If(fileData.IdTurno.HasValue, fileData.IdTurno.Value, DBNull.Value)
+            row("IdServicio") = If(fileData.IdServicio.HasValue, fileData.IdServicio.Value, DBNull.Value)
+            row("Duplicado") = False
+            ' Only the values are copied into a new row, and row itself stays detached from the
             ' table.
-            fileData.TablaVentasDetalle.Rows.Add(row__1.ItemArray)
+            fileData.TablaVentasDetalle.Rows.Add(row.ItemArray)
 
             ' Shift and service totals accumulate raw cents, unlike the row, which holds Tarifa /
             ' 100.
@@ -302,59 +302,59 @@ Friend Class Registro10
             End If
             Rf.Registros += 1
 
-            Dim row__1 As DataRow = fileData.TableFileDetailData.NewRow
-            row__1("C_ARCHIVO") = fileData.Archivo
-            row__1("C_ID") = fileData.IdArchivo
-            row__1("C_INTERNO") = fileData.Interno
-            row__1("C_RAMAL") = fileData.Ramal
-            row__1("C_EMPRESA") = fileData.Empresa
-            row__1("C_LINEA") = fileData.Linea
-            row__1("D_FECHA_EVENTO") = FECHA.Date
+            Dim row As DataRow = fileData.TableFileDetailData.NewRow
+            row("C_ARCHIVO") = fileData.Archivo
+            row("C_ID") = fileData.IdArchivo
+            row("C_INTERNO") = fileData.Interno
+            row("C_RAMAL") = fileData.Ramal
+            row("C_EMPRESA") = fileData.Empresa
+            row("C_LINEA") = fileData.Linea
+            row("D_FECHA_EVENTO") = FECHA.Date
             ' 24-hour time with no separators, so 14:05:09 becomes 140509.
-            row__1("D_HORA_EVENTO") = FECHA.ToString("HHmmss")
-            row__1("D_NUMERO_EVENTO") = DTSN
-            row__1("D_TIPO_TRANSACCION") = 10
-            row__1("D_IMPORTE_TARIFA") = FARE_VALUE / 100
-            row__1("D_TARJETA_INTERNO") = MOBILE_DEVICE_HW_ID
-            row__1("D_TRANSACCION_TARJETA") = DTSN
-            row__1("D_MONTO_DESCONTAR") = FARE_VALUE / 100
+            row("D_HORA_EVENTO") = FECHA.ToString("HHmmss")
+            row("D_NUMERO_EVENTO") = DTSN
+            row("D_TIPO_TRANSACCION") = 10
+            row("D_IMPORTE_TARIFA") = FARE_VALUE / 100
+            row("D_TARJETA_INTERNO") = MOBILE_DEVICE_HW_ID
+            row("D_TRANSACCION_TARJETA") = DTSN
+            row("D_MONTO_DESCONTAR") = FARE_VALUE / 100
             ' LIMITE_DISPONIBLE is in cents like the fare, so 15000 becomes 150.
-            row__1("D_SALDO") = LIMITE_DISPONIBLE / 100
-            row__1("D_TARJETA_EXTERNO") = MOBILE_DEVICE_HW_ID
-            row__1("D_LINE_CODE") = 0
-            row__1("D_SECTION") = 0
-            row__1("D_QTYTRIP") = 0
-            row__1("D_DUPLICADO") = "N"
-            row__1("D_LIQUIDADO") = "N"
-            row__1("C_KEY") = 0
-            row__1("D_IMPORTE_ORIGINAL") = Tarifa / 100
-            row__1("D_IMPORTE_DESCUENTO") = ajuste / 100
-            row__1("D_APPID") = 624
-            row__1("D_APPID_USER") = 5
-            row__1("C_LEGAJO_REAL") = DBNull.Value
-            row__1("D_SECCION") = fileData.Seccion
-            row__1("D_CHECKIN") = CHECK_IN
-            row__1("D_CHECKOUT") = CHECK_OUT
-            row__1("C_FECHA_BAJADA") = fileData.FechaLectura
-            row__1("C_FECHA_LIQUIDACION") = fileData.FechaLiquidacion
-            row__1("C_DISPOSITIVO") = fileData.Dispositivo
-            row__1("C_ID_BINARIO") = DBNull.Value
-            row__1("C_LIQUIDADO") = DBNull.Value
-            row__1("C_LEGAJO") = fileData.Legajo
+            row("D_SALDO") = LIMITE_DISPONIBLE / 100
+            row("D_TARJETA_EXTERNO") = MOBILE_DEVICE_HW_ID
+            row("D_LINE_CODE") = 0
+            row("D_SECTION") = 0
+            row("D_QTYTRIP") = 0
+            row("D_DUPLICADO") = "N"
+            row("D_LIQUIDADO") = "N"
+            row("C_KEY") = 0
+            row("D_IMPORTE_ORIGINAL") = Tarifa / 100
+            row("D_IMPORTE_DESCUENTO") = ajuste / 100
+            row("D_APPID") = 624
+            row("D_APPID_USER") = 5
+            row("C_LEGAJO_REAL") = DBNull.Value
+            row("D_SECCION") = fileData.Seccion
+            row("D_CHECKIN") = CHECK_IN
+            row("D_CHECKOUT") = CHECK_OUT
+            row("C_FECHA_BAJADA") = fileData.FechaLectura
+            row("C_FECHA_LIQUIDACION") = fileData.FechaLiquidacion
+            row("C_DISPOSITIVO") = fileData.Dispositivo
+            row("C_ID_BINARIO") = DBNull.Value
+            row("C_LIQUIDADO") = DBNull.Value
+            row("C_LEGAJO") = fileData.Legajo
             ' ToShortDateString follows the current culture, so this text can differ between
             ' machines.
-            row__1("D_FECHA_EVENTO_ORIGINAL") = FECHA.ToShortDateString
-            row__1("D_HORA_EVENTO_ORIGINAL") = FECHA.ToString("HHmmss")
+            row("D_FECHA_EVENTO_ORIGINAL") = FECHA.ToShortDateString
+            row("D_HORA_EVENTO_ORIGINAL") = FECHA.ToString("HHmmss")
             ' An empty or Nothing code falls back to section 1, and likewise direction 0 on the
             ' next line.
-            row__1("C_SECCION") = If(String.IsNullOrEmpty(fileData.Codigo_Seccion), 1, fileData.Codigo_Seccion)
-            row__1("C_SENTIDO") = If(String.IsNullOrEmpty(fileData.Codigo_Sentido), 0, fileData.Codigo_Sentido)
-            row__1("C_LATITUD") = fileData.UltimaLatitud
-            row__1("C_LONGITUD") = fileData.UltimaLongitud
-            row__1("C_NUMERO_VIAJE") = 0
+            row("C_SECCION") = If(String.IsNullOrEmpty(fileData.Codigo_Seccion), 1, fileData.Codigo_Seccion)
+            row("C_SENTIDO") = If(String.IsNullOrEmpty(fileData.Codigo_Sentido), 0, fileData.Codigo_Sentido)
+            row("C_LATITUD") = fileData.UltimaLatitud
+            row("C_LONGITUD") = fileData.UltimaLongitud
+            row("C_NUMERO_VIAJE") = 0
 
             ' Unlike the other Leer, the row object itself is added here.
-            fileData.TableFileDetailData.Rows.Add(row__1)
+            fileData.TableFileDetailData.Rows.Add(row)
 
 
             ' These totals also add raw cents, while the row holds amounts divided by 100.
