@@ -344,7 +344,7 @@ Implements IVisualizador
     Private _DeviceFunction As Integer
     Private _ModelHW As Integer
     Private _DeviceSerialNumber As Integer
-    Private _InternalSAMSerialNumbner As String
+    Private _InternalSAMSerialNumber As String
     Private _SamSerialNumber As Integer
     Private _CipherCode As Integer
     Private _DeviceSupplier As Integer
@@ -520,10 +520,10 @@ Implements IVisualizador
 
     Public Property INTERNAL_SAM_SERIAL_NUMBER() As String
         Get
-            Return Me._InternalSAMSerialNumbner
+            Return Me._InternalSAMSerialNumber
         End Get
         Set(ByVal value As String)
-            Me._InternalSAMSerialNumbner = value
+            Me._InternalSAMSerialNumber = value
         End Set
     End Property
 

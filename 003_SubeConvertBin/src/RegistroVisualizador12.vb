@@ -45,7 +45,7 @@ Public Class RegistroVisualizador12
     Private _OperationCode As Integer
     Private _ValidationType As Integer
     Private _PartialFareSequence As Integer
-    Private _FareVaule As Decimal
+    Private _FareValue As Decimal
     Private _Discount As Decimal
     Private _EffectiveAmount As Decimal
     ''' <summary>
@@ -389,10 +389,10 @@ Public Class RegistroVisualizador12
     ''' </summary>
     Public Property FARE_VALUE As Decimal
         Get
-            Return _FareVaule
+            Return _FareValue
         End Get
         Set(value As Decimal)
-            _FareVaule = value
+            _FareValue = value
         End Set
     End Property
     Public Property DISCOUNT As Decimal

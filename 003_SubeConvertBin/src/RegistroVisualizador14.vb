@@ -15,8 +15,8 @@ Public Class RegistroVisualizador14
     Private _CheckIn As Integer
     Private _CheckOut As Integer
     Private _OperationCode As Integer
-    Private _FareVaule As Decimal
-    Private _TransactionToek As Long
+    Private _FareValue As Decimal
+    Private _TransactionToken As Long
     Private _PanHash As String
     Private _CardBin As Integer
     Private _Last4PAN As Integer
@@ -198,19 +198,19 @@ Public Class RegistroVisualizador14
     ''' </summary>
     Public Property FARE_VALUE As Decimal
         Get
-            Return _FareVaule
+            Return _FareValue
         End Get
         Set(value As Decimal)
-            _FareVaule = value
+            _FareValue = value
         End Set
     End Property
 
     Public Property TRANSACTION_TOKEN As Long
         Get
-            Return _TransactionToek
+            Return _TransactionToken
         End Get
         Set(value As Long)
-            _TransactionToek = value
+            _TransactionToken = value
         End Set
     End Property
 

@@ -9,12 +9,12 @@ Public Class RegistroVisualizador213
     Private _DTSN As Int32
     Private _Fecha As Date
     Private _DeviceSerialNumber As String
-    Private _DeviceFuncition As Int32
+    Private _DeviceFunction As Int32
     ''' <summary>
     ''' Supplier, brand and model are nullable. Nothing means the value was never set, which is
     ''' different from a stored zero.
     ''' </summary>
-    Private _DeviceSuplier As Int32?
+    Private _DeviceSupplier As Int32?
     Private _Marca As Int32?
     Private _Modelo As Int32?
     Private _BootVersion As Int32
@@ -79,19 +79,19 @@ Public Class RegistroVisualizador213
 
     Public Property DEVICE_FUNCTION As Integer
         Get
-            Return _DeviceFuncition
+            Return _DeviceFunction
         End Get
         Set(value As Integer)
-            _DeviceFuncition = value
+            _DeviceFunction = value
         End Set
     End Property
 
     Public Property DEVICE_SUPLIER As Integer?
         Get
-            Return _DeviceSuplier
+            Return _DeviceSupplier
         End Get
         Set(value As Integer?)
-            _DeviceSuplier = value
+            _DeviceSupplier = value
         End Set
     End Property
 
