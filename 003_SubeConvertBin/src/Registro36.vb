@@ -31,14 +31,14 @@ Friend Class Registro36
 
         ' There is one entry per calendar day, because the time is dropped. Records at 08:00 and
         ' 23:59 of the same day share an entry, and the first record of a day creates it.
-        Dim ValuefechaRegistro = (From t As RegistrosFecha2 In fileData.RegistrosPorFecha Where t.Fecha = fecha.Date).FirstOrDefault
+        Dim fechaRegistro = (From t As RegistrosFecha2 In fileData.RegistrosPorFecha Where t.Fecha = fecha.Date).FirstOrDefault
 
-        If IsNothing(ValuefechaRegistro) Then
-            ValuefechaRegistro = New RegistrosFecha2(fecha.Date)
-            fileData.RegistrosPorFecha.Add(ValuefechaRegistro)
+        If IsNothing(fechaRegistro) Then
+            fechaRegistro = New RegistrosFecha2(fecha.Date)
+            fileData.RegistrosPorFecha.Add(fechaRegistro)
         End If
 
-        ValuefechaRegistro.Registros += 1
+        fechaRegistro.Registros += 1
 
         _RegistroVisualizador = New RegistroVisualizador36
         _RegistroVisualizador.RECORD_VERSION = _Version
