@@ -125,7 +125,7 @@ Friend Class Registro7
             'Obtener SENTIDO
             Dim SENTIDO As Integer = Read1(byteData, start)
 
-            Dim CheckOutTim As Integer = Read2(byteData, start)
+            Dim CheckOut_Time As Integer = Read2(byteData, start)
 
             ' Version 2 has one more byte before the reserved block. It is read and discarded.
             If _Version = 2 Then
@@ -165,7 +165,7 @@ Friend Class Registro7
             visualizador.CHECK_IN = CHECK_IN
             visualizador.CHECK_OUT = CHECK_OUT
             visualizador.SENTIDO = SENTIDO
-            visualizador.CheckOut_Time = CheckOutTim
+            visualizador.CheckOut_Time = CheckOut_Time
             _RegistroVisualizador = visualizador
 
             Dim Boleto As Integer = FARE_VALUE
@@ -345,7 +345,7 @@ Friend Class Registro7
             'Obtener SENTIDO
             Dim SENTIDO As Integer = Read1(byteData, start)
 
-            Dim CheckOutTim As Integer = Read2(byteData, start)
+            Dim CheckOut_Time As Integer = Read2(byteData, start)
 
             ' As in the other overload, version 2 has one extra byte that is skipped.
             If _Version = 2 Then
@@ -382,7 +382,7 @@ Friend Class Registro7
             visualizador.CHECK_IN = CHECK_IN
             visualizador.CHECK_OUT = CHECK_OUT
             visualizador.SENTIDO = SENTIDO
-            visualizador.CheckOut_Time = CheckOutTim
+            visualizador.CheckOut_Time = CheckOut_Time
             _RegistroVisualizador = visualizador
 
             ' importe never changes, so D_IMPORTE_DESCUENTO is always 0.
