@@ -25,22 +25,22 @@ Class Registro11
         start += 2
         ' start is ByVal, so the 2-byte skip above affects only this call.
         Dim DTSN = Read4(byteData, start)
-        Dim _FechaPorBloque = ReadDate(byteData, start)
+        Dim fecha = ReadDate(byteData, start)
         ' ArchivoBinario counts into RegistrosFecha2, kept apart from the RegistrosFecha counts of
         ' the FileDataView path.
         Dim RFecha2 = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
         ' The first record of a day creates its counter and later ones reuse it, so there is one
         ' entry per day.
         If IsNothing(RFecha2) Then
-            RFecha2 = New RegistrosFecha2(_FechaPorBloque.Date)
+            RFecha2 = New RegistrosFecha2(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha2)
         End If
         RFecha2.Registros += 1
         _RegistroVisualizador = New RegistroVisualizador11
         _RegistroVisualizador.RECORD_VERSION = _Version
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
         _RegistroVisualizador.DTSN = DTSN
         Return True
     End Function
@@ -49,7 +49,7 @@ Class Registro11
         If Not VerificarVersion(byteData, start) Then Return False
         ' The date comes from bytes 6 to 9. start + 9 must be inside byteData or the indexing
         ' throws.
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
             {
              byteData(start + 6),
              byteData(start + 7),
@@ -57,16 +57,16 @@ Class Registro11
              byteData(start + 9)
             })
         Dim RFecha = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
         If IsNothing(RFecha) Then
-            RFecha = New RegistrosFecha(_FechaPorBloque.Date)
+            RFecha = New RegistrosFecha(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha)
         End If
         RFecha.Registros += 1
         _RegistroVisualizador = New RegistroVisualizador11
         _RegistroVisualizador.RECORD_VERSION = _Version
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
         Return True
     End Function
 

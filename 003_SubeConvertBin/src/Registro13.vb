@@ -23,21 +23,21 @@ Class Registro13
         ' Skips the type and version bytes, so DTSN is bytes 2 to 5 and the date bytes 6 to 9.
         start += 2
         Dim DTSN = Read4(byteData, start)
-        Dim _FechaPorBloque = ReadDate(byteData, start)
+        Dim fecha = ReadDate(byteData, start)
         ' The key is the Date part only, so times within one day share a counter.
         Dim RFecha2 = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
         ' A counter is created once per day and reused, so this path never adds a second entry for
         ' the same day.
         If IsNothing(RFecha2) Then
-            RFecha2 = New RegistrosFecha2(_FechaPorBloque.Date)
+            RFecha2 = New RegistrosFecha2(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha2)
         End If
         RFecha2.Registros += 1
         _RegistroVisualizador = New RegistroVisualizador13
         _RegistroVisualizador.RECORD_VERSION = _Version
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
         _RegistroVisualizador.DTSN = DTSN
         Return True
     End Function
@@ -46,7 +46,7 @@ Class Registro13
         If Not VerificarVersion(byteData, start) Then Return False
         ' Date bytes 6 to 9 are copied into a new 4-byte array. start + 9 must be within byteData
         ' or the indexing throws.
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
         {
          byteData(start + 6),
          byteData(start + 7),
@@ -54,17 +54,17 @@ Class Registro13
          byteData(start + 9)
         })
         Dim RFecha = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
         If IsNothing(RFecha) Then
-            RFecha = New RegistrosFecha(_FechaPorBloque.Date)
+            RFecha = New RegistrosFecha(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha)
         End If
         RFecha.Registros += 1
         ' Each call builds a fresh display item. DTSN stays 0 because nothing assigns it here.
         _RegistroVisualizador = New RegistroVisualizador13
         _RegistroVisualizador.RECORD_VERSION = _Version
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
         Return True
     End Function
 
