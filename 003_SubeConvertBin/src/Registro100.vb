@@ -115,19 +115,19 @@ Inherits RegistroSube
             End If
 
             ' se agrega el registro contabilizar dia
-            Dim listRegistroFechaByDia = (From p In fileData.RegistrosPorFecha Where p.Fecha = fecha.Date).FirstOrDefault()
+            Dim registrosDeFecha = (From p In fileData.RegistrosPorFecha Where p.Fecha = fecha.Date).FirstOrDefault()
 
             ' Buckets are keyed by calendar date without time. Records at 08:10 and 23:55 on the
             ' same day share one bucket and raise its count by 2 between them. The first record of
             ' a new day adds its bucket before being counted.
-            If (IsNothing(listRegistroFechaByDia)) Then
+            If (IsNothing(registrosDeFecha)) Then
                 ' This list takes RegistrosFecha2, while the FileDataView overload below uses
                 ' RegistrosFecha.
-                listRegistroFechaByDia = New RegistrosFecha2(fecha.Date)
-                fileData.RegistrosPorFecha.Add(listRegistroFechaByDia)
+                registrosDeFecha = New RegistrosFecha2(fecha.Date)
+                fileData.RegistrosPorFecha.Add(registrosDeFecha)
             End If
 
-            listRegistroFechaByDia.Registros += 1
+            registrosDeFecha.Registros += 1
 
             Me._RegistroVisualizador = New RegistroVisualizador100
             Me._RegistroVisualizador.RECORD_VERSION = Me._Version
@@ -264,15 +264,15 @@ Inherits RegistroSube
 
 
             ' se agrega el registro contabilizar dia
-            Dim listRegistroFechaByDia = (From p In fileData.RegistrosPorFecha Where p.Fecha = fecha.Date).FirstOrDefault()
+            Dim registrosDeFecha = (From p In fileData.RegistrosPorFecha Where p.Fecha = fecha.Date).FirstOrDefault()
 
             ' Same per-day bucket rule as the ArchivoBinario overload, but with RegistrosFecha
             ' objects.
-            If (IsNothing(listRegistroFechaByDia)) Then
-                listRegistroFechaByDia = New RegistrosFecha(fecha.Date)
-                fileData.RegistrosPorFecha.Add(listRegistroFechaByDia)
+            If (IsNothing(registrosDeFecha)) Then
+                registrosDeFecha = New RegistrosFecha(fecha.Date)
+                fileData.RegistrosPorFecha.Add(registrosDeFecha)
             End If
-            listRegistroFechaByDia.Registros += 1
+            registrosDeFecha.Registros += 1
 
 
             Me._RegistroVisualizador = New RegistroVisualizador100
