@@ -47,7 +47,7 @@ Public Class ArchivoBinario
 
     'Importes
     Public Property MaximoImporteValido As Decimal
-    Public Property SalteaImportesIvalidos As Boolean
+    Public Property SalteaImportesInvalidos As Boolean
     Public Property TieneImportesInvalidos As Boolean
     Public Property TieneDistanciasInvalidas As Boolean
 

@@ -10,7 +10,7 @@ Public Class LectorBinario
     Public Sub New(salteaImportesInvalidos As Boolean, maximoImporteValido As Decimal, Optional logeaRegistros As Boolean = False)
         _Visualizador = New List(Of IVisualizador)
         _Archivo = New ArchivoBinario(maximoImporteValido)
-        _Archivo.SalteaImportesIvalidos = salteaImportesInvalidos
+        _Archivo.SalteaImportesInvalidos = salteaImportesInvalidos
         _LogeaRegistros = logeaRegistros
     End Sub
 

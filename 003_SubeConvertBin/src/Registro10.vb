@@ -131,7 +131,7 @@ Friend Class Registro10
             Dim Tarifa As Integer = FARE_VALUE
             If Tarifa > (fileData.MaximoImporteValido * 100) OrElse Tarifa < 0 Then
                 fileData.TieneImportesInvalidos = True
-                If fileData.SalteaImportesIvalidos Then
+                If fileData.SalteaImportesInvalidos Then
                     Return True
                 End If
             End If

@@ -149,7 +149,7 @@ Friend Class Registro12
             If effectiveAmount > fileData.MaximoImporteValido * 100 OrElse effectiveAmount < 0 Then
                 fileData.TieneImportesInvalidos = True
                 'si esta configurado para saltear importes inválidos, pasa a la siguiente transacción
-                If fileData.SalteaImportesIvalidos Then
+                If fileData.SalteaImportesInvalidos Then
                     Return True
                 End If
             End If

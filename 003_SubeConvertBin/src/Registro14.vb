@@ -180,7 +180,7 @@ Friend Class Registro14
             fileData.TieneImportesInvalidos = True
             ' Skipping returns True, so the record counts as read and TieneImportesInvalidos stays
             ' set. No detail row and no monetary totals are added.
-            If fileData.SalteaImportesIvalidos Then Return True
+            If fileData.SalteaImportesInvalidos Then Return True
         End If
 
         Dim nRowC As DataRow = fileData.TablaVentasDetalle.NewRow

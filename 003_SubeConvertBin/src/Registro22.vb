@@ -152,7 +152,7 @@ Class Registro22
                 fileData.TieneImportesInvalidos = True
                 ' Returning True counts the record as read, but no row, counter or per-date total
                 ' is recorded for it.
-                If fileData.SalteaImportesIvalidos Then
+                If fileData.SalteaImportesInvalidos Then
                     Return True
                 End If
             End If

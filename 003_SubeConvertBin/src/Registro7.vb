@@ -176,7 +176,7 @@ Friend Class Registro7
             ' totals.
             If Boleto > (fileData.MaximoImporteValido * 100) OrElse Boleto < 0 Then
                 fileData.TieneImportesInvalidos = True
-                If fileData.SalteaImportesIvalidos Then
+                If fileData.SalteaImportesInvalidos Then
                     Return True
                 End If
             End If
