@@ -4,7 +4,7 @@ Public Class CodigosHelper
     ''' Ids 1 to 4 all map to "Reservado". 14, negative ids and anything above 17 fall through to
     ''' "N/S".
     ''' </summary>
-    Public Shared Function GetDeviceSuplierName(ByVal id As Integer) As String
+    Public Shared Function GetDeviceSupplierName(ByVal id As Integer) As String
 
         Select Case id
             Case 0 : Return "No definido"

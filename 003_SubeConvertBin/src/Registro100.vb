@@ -559,7 +559,7 @@ Implements IVisualizador
     ''' </summary>
     Public ReadOnly Property DEVICE_SUPPLIER_DES() As String
         Get
-            Return CodigosHelper.GetDeviceSuplierName(Me._DeviceSupplier)
+            Return CodigosHelper.GetDeviceSupplierName(Me._DeviceSupplier)
         End Get
     End Property
 
