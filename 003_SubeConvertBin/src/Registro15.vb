@@ -20,7 +20,7 @@ Class Registro15
     Protected Friend Overrides Function Leer(ByRef fileData As ArchivoBinario, byteData() As Byte, start As Integer) As Boolean
         If Not VerificarVersion(byteData, start) Then Return False
         ' start + 9 must be inside byteData, otherwise indexing throws before anything is counted.
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
             {
              byteData(start + 6),
              byteData(start + 7),
@@ -29,23 +29,23 @@ Class Registro15
             })
         ' Days are matched on Date only, so every time of day lands on the same counter.
         Dim RFecha2 = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
         ' A day's counter is created by its first record and reused afterwards.
         If IsNothing(RFecha2) Then
-            RFecha2 = New RegistrosFecha2(_FechaPorBloque.Date)
+            RFecha2 = New RegistrosFecha2(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha2)
         End If
         RFecha2.Registros += 1
         _RegistroVisualizador = New RegistroVisualizador15
         _RegistroVisualizador.RECORD_VERSION = _Version
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
         Return True
     End Function
 
     Protected Friend Overrides Function Leer(ByRef fileData As FileDataView, byteData() As Byte, start As Integer) As Boolean
         If Not VerificarVersion(byteData, start) Then Return False
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
             {
              byteData(start + 6),
              byteData(start + 7),
@@ -53,16 +53,16 @@ Class Registro15
              byteData(start + 9)
             })
         Dim RFecha = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
         If IsNothing(RFecha) Then
-            RFecha = New RegistrosFecha(_FechaPorBloque.Date)
+            RFecha = New RegistrosFecha(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha)
         End If
         RFecha.Registros += 1
         _RegistroVisualizador = New RegistroVisualizador15
         _RegistroVisualizador.RECORD_VERSION = _Version
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
         Return True
     End Function
 

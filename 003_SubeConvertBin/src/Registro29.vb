@@ -24,7 +24,7 @@ Class Registro29
 
         ' Four bytes at offsets 6 to 9 hold the date. If start + 9 is past the end of byteData,
         ' this throws instead of returning False.
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
                         {
                          byteData(start + 6),
                          byteData(start + 7),
@@ -35,12 +35,12 @@ Class Registro29
         ' Because matching is on Date, records at 08:00 and 23:59 on one day increment the same
         ' counter.
         Dim RFecha2 = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
 
         ' Counters are created only when needed, one per day, in order of first appearance.
         If IsNothing(RFecha2) Then
-            RFecha2 = New RegistrosFecha2(_FechaPorBloque.Date)
+            RFecha2 = New RegistrosFecha2(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha2)
         End If
 
@@ -50,7 +50,7 @@ Class Registro29
         _RegistroVisualizador = New RegistroVisualizador29
         _RegistroVisualizador.RECORD_VERSION = _Version
         ' DTSN is left at 0 on both paths for this type.
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
 
 
         Return True
@@ -61,7 +61,7 @@ Class Registro29
         If Not VerificarVersion(byteData, start) Then Return False
 
 
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
                         {
                          byteData(start + 6),
                          byteData(start + 7),
@@ -70,11 +70,11 @@ Class Registro29
                         })
 
         Dim RFecha = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
 
         If IsNothing(RFecha) Then
-            RFecha = New RegistrosFecha(_FechaPorBloque.Date)
+            RFecha = New RegistrosFecha(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha)
         End If
 
@@ -83,7 +83,7 @@ Class Registro29
 
         _RegistroVisualizador = New RegistroVisualizador29
         _RegistroVisualizador.RECORD_VERSION = _Version
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
 
 
         Return True

@@ -23,7 +23,7 @@ Class Registro30
 
         ' start + 9 must lie inside byteData. A short buffer throws IndexOutOfRangeException here
         ' before any count changes.
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
         {
          byteData(start + 6),
          byteData(start + 7),
@@ -34,13 +34,13 @@ Class Registro30
         ' ArchivoBinario tallies into RegistrosFecha2 while FileDataView tallies into
         ' RegistrosFecha, so each path keeps its own per-day totals.
         Dim RFecha2 = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
 
         ' The first record seen for a day creates the counter with the time stripped. The
         ' increment below then runs for every record, new day or not.
         If IsNothing(RFecha2) Then
-            RFecha2 = New RegistrosFecha2(_FechaPorBloque.Date)
+            RFecha2 = New RegistrosFecha2(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha2)
         End If
 
@@ -50,7 +50,7 @@ Class Registro30
         _RegistroVisualizador = New RegistroVisualizador30
         _RegistroVisualizador.RECORD_VERSION = _Version
         ' FECHA keeps the full timestamp even though counting uses only the date.
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
 
         Return True
     End Function
@@ -59,7 +59,7 @@ Class Registro30
         If Not VerificarVersion(byteData, start) Then Return False
 
 
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
         {
          byteData(start + 6),
          byteData(start + 7),
@@ -68,11 +68,11 @@ Class Registro30
         })
 
         Dim RFecha = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
 
         If IsNothing(RFecha) Then
-            RFecha = New RegistrosFecha(_FechaPorBloque.Date)
+            RFecha = New RegistrosFecha(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha)
         End If
 
@@ -80,7 +80,7 @@ Class Registro30
 
         _RegistroVisualizador = New RegistroVisualizador30
         _RegistroVisualizador.RECORD_VERSION = _Version
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
 
         Return True
     End Function

@@ -24,7 +24,7 @@ Class Registro88
         If Not VerificarVersion(byteData, start) Then Return False
         ' The four date bytes are copied into a new array. start + 9 must be within byteData or
         ' the indexing throws.
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
         {
          byteData(start + 6),
          byteData(start + 7),
@@ -34,25 +34,25 @@ Class Registro88
         ' ArchivoBinario keeps RegistrosFecha2 counters and FileDataView keeps RegistrosFecha, so
         ' the two paths never share a counter.
         Dim RFecha2 = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
         ' A counter is created only when none exists for this day, so each day appears once, in
         ' order of first appearance.
         If IsNothing(RFecha2) Then
-            RFecha2 = New RegistrosFecha2(_FechaPorBloque.Date)
+            RFecha2 = New RegistrosFecha2(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha2)
         End If
         RFecha2.Registros += 1
         _RegistroVisualizador = New RegistroVisualizador88
         _RegistroVisualizador.RECORD_VERSION = _Version
         ' FECHA keeps the time of day; only the counter key is truncated to Date.
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
         Return True
     End Function
 
     Protected Friend Overrides Function Leer(ByRef fileData As FileDataView, byteData() As Byte, start As Integer) As Boolean
         If Not VerificarVersion(byteData, start) Then Return False
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
         {
          byteData(start + 6),
          byteData(start + 7),
@@ -60,16 +60,16 @@ Class Registro88
          byteData(start + 9)
         })
         Dim RFecha = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
         If IsNothing(RFecha) Then
-            RFecha = New RegistrosFecha(_FechaPorBloque.Date)
+            RFecha = New RegistrosFecha(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha)
         End If
         RFecha.Registros += 1
         _RegistroVisualizador = New RegistroVisualizador88
         _RegistroVisualizador.RECORD_VERSION = _Version
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
         Return True
     End Function
 

@@ -31,18 +31,18 @@ Class Registro9
         start += 51
 
         Dim DTSN = Read4(byteData, start)
-        Dim _FechaPorBloque = ReadDate(byteData, start)
+        Dim fecha = ReadDate(byteData, start)
 
         ' Days are matched on Date alone, so records at different times of one day share a
         ' counter.
         Dim RFecha2 = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
 
         ' The first record of a new day creates its counter with the time stripped. Later records
         ' find it, so the list holds one entry per day.
         If IsNothing(RFecha2) Then
-            RFecha2 = New RegistrosFecha2(_FechaPorBloque.Date)
+            RFecha2 = New RegistrosFecha2(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha2)
         End If
 
@@ -52,7 +52,7 @@ Class Registro9
         _RegistroVisualizador = New RegistroVisualizador9
         _RegistroVisualizador.RECORD_VERSION = _Version
         ' FECHA keeps the full date and time; only the counter key drops the time.
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
         _RegistroVisualizador.DTSN = DTSN
 
 
@@ -66,7 +66,7 @@ Class Registro9
 
         ' The date comes from bytes 6 to 9 of the record. start + 9 must lie inside byteData or
         ' the indexing throws.
-        Dim _FechaPorBloque = ReadDate(
+        Dim fecha = ReadDate(
             {
              byteData(start + 6),
              byteData(start + 7),
@@ -75,11 +75,11 @@ Class Registro9
             })
 
         Dim RFecha = fileData.RegistrosPorFecha.Where(
-                Function(x) x.Fecha = _FechaPorBloque.Date
+                Function(x) x.Fecha = fecha.Date
                 ).FirstOrDefault
 
         If IsNothing(RFecha) Then
-            RFecha = New RegistrosFecha(_FechaPorBloque.Date)
+            RFecha = New RegistrosFecha(fecha.Date)
             fileData.RegistrosPorFecha.Add(RFecha)
         End If
 
@@ -89,7 +89,7 @@ Class Registro9
         ' DTSN is not set on this path, so it stays 0.
         _RegistroVisualizador = New RegistroVisualizador9
         _RegistroVisualizador.RECORD_VERSION = _Version
-        _RegistroVisualizador.FECHA = _FechaPorBloque
+        _RegistroVisualizador.FECHA = fecha
 
         Return True
     End Function
