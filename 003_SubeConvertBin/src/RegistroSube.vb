@@ -68,7 +68,7 @@ Partial Friend MustInherit Class RegistroSube
     ''' Big-endian 16-bit value from 0 to 65535. For example, 01 2C gives 300.
     ''' </summary>
     Protected Function ReadWORD(byteFieldData() As Byte) As Integer
-        Return CInt((byteFieldData(0) * 256) + byteFieldData(1))
+        Return (byteFieldData(0) * 256) + byteFieldData(1)
     End Function
 
     ''' <summary>
