@@ -15,7 +15,7 @@ Public Class frmPrincipal
     Private MessageError As String = String.Empty
     Private oEmp As New EmpresaLogica, oPam As New ParametrosLogica, oPamEmp As New ParametrosLogica
 
-    Private reimpotaBinarios As Boolean = False
+    Private reimportaBinarios As Boolean = False
     Private importaArchivosConCocheCero As Boolean = False
     Private importaArchivoSinDetalle As Boolean = True
     Private valorImporteInvalido As Decimal = 100
@@ -153,7 +153,7 @@ Public Class frmPrincipal
         End Try
 
         Try
-            reimpotaBinarios = oPam.Valor("RE_IMPORTA_VENTAS", "C", Nothing) = "S"
+            reimportaBinarios = oPam.Valor("RE_IMPORTA_VENTAS", "C", Nothing) = "S"
         Catch ex As Exception
             Log.Debug(ex, "No se pudo leer el parámetro RE_IMPORTA_VENTAS. Se utilizará el valor por defecto (N)")
         End Try
@@ -416,7 +416,7 @@ Public Class frmPrincipal
             listaArchivos.RemoveRange(0, cantidad)
             For Each eDB As DatosEmpresa In listaEmpresas
                 NLog.MappedDiagnosticsContext.Set("empresa", eDB.Empresa)
-                If Not eDB.Importar2(pathPendientes, pathImportados, reimpotaBinarios, Me) Then
+                If Not eDB.Importar2(pathPendientes, pathImportados, reimportaBinarios, Me) Then
                     msg = eDB.MessageError
                     Exit While
                 End If
@@ -490,7 +490,7 @@ Public Class frmPrincipal
 
             Log.Trace("    Validando existencia")
             'Validar Existencia
-            If Not reimpotaBinarios Then
+            If Not reimportaBinarios Then
                 If empresa.oNeg.Traer(nombre, Nothing).Rows.Count > 0 Then
                     Log.Warn("No se importa el binario {0} por estar importado", nombre)
                     msg = String.Format("No se importa el binario {0} por estar importado", nombre)
@@ -606,7 +606,7 @@ Public Class frmPrincipal
 
             Log.Trace("    Validando existencia")
             'Validar Existencia
-            If Not reimpotaBinarios Then
+            If Not reimportaBinarios Then
                 If empresa.LogicaVentas.Ventas_Select(nombre, Nothing).Rows.Count > 0 Then
                     Log.Warn("No se importa el binario {0} por estar importado", nombre)
                     msg = String.Format("No se importa el binario {0} por estar importado", nombre)
