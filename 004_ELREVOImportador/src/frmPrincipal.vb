@@ -458,9 +458,9 @@ Public Class frmPrincipal
             Log.Trace("    Validando interno")
             'Validar Interno
             If DatosArchivo.Interno <> 0 Then
-                Dim fakeVar As String = CType(DatosArchivo.Interno, String)
-                Dim fakeIntVar As Integer = 0
-                If Not Integer.TryParse(fakeVar, fakeIntVar) Then ok = False
+                Dim internoTexto As String = CType(DatosArchivo.Interno, String)
+                Dim internoNumero As Integer = 0
+                If Not Integer.TryParse(internoTexto, internoNumero) Then ok = False
             Else
                 ok = False
             End If
@@ -584,9 +584,9 @@ Public Class frmPrincipal
             Log.Trace("    Validando interno")
             'Validar Interno
             If lector.Archivo.Interno <> 0 Then
-                Dim fakeVar As String = CType(lector.Archivo.Interno, String)
-                Dim fakeIntVar As Integer = 0
-                If Not Integer.TryParse(fakeVar, fakeIntVar) Then ok = False
+                Dim internoTexto As String = CType(lector.Archivo.Interno, String)
+                Dim internoNumero As Integer = 0
+                If Not Integer.TryParse(internoTexto, internoNumero) Then ok = False
             Else
                 ok = False
             End If
