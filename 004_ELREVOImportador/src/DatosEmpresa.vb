@@ -263,7 +263,7 @@ Public NotInheritable Class DatosEmpresa
         _MessageError = String.Format("Error al intentar el bulk delete - {0}", oNeg.MessageError)
         ' When oNeg kept the underlying exception, its SQL details are logged before the rollback.
         If oNeg.Excepcion IsNot Nothing Then
-          Dim ex As SqlException = CType(CObj(oNeg.Excepcion), SqlException)
+          Dim ex As SqlException = CType(oNeg.Excepcion, SqlException)
           Log.Error("Exception: Cod: {0} | Class: {1} | Data: {2} | LineN: {3} | Number {4} | SP: {5} | Source: {6} | State: {7} | Trace: {8}",
                     ex.ErrorCode, ex.Class, ex.Data, ex.LineNumber, ex.Number, ex.Procedure, ex.Source, ex.State, ex.StackTrace)
         End If
@@ -451,7 +451,7 @@ Public NotInheritable Class DatosEmpresa
         Log.Error("Error al intentar el bulk delete - {0}", LogicaVentas.MessageError)
         _MessageError = String.Format("Error al intentar el bulk delete - {0}", LogicaVentas.MessageError)
         If LogicaVentas.Excepcion IsNot Nothing Then
-          Dim ex As SqlException = CType(CObj(LogicaVentas.Excepcion), SqlException)
+          Dim ex As SqlException = CType(LogicaVentas.Excepcion, SqlException)
           Log.Error("Exception: Cod: {0} | Class: {1} | Data: {2} | LineN: {3} | Number {4} | SP: {5} | Source: {6} | State: {7} | Trace: {8}",
                     ex.ErrorCode, ex.Class, ex.Data, ex.LineNumber, ex.Number, ex.Procedure, ex.Source, ex.State, ex.StackTrace)
         End If

@@ -341,8 +341,8 @@ Public Class frmPrincipal
 
             For Each orEmp As DataRow In dt.Rows
                 If Integer.Parse(orEmp("E_LINEA_SUBE_DB")) <> 0 Then
-                    Dim codE As Integer = Integer.Parse(Integer.Parse(orEmp("E_LINEA_SUBE_DB")))
-                    Dim codL As Integer = Integer.Parse(Integer.Parse(orEmp("E_LINEA_SUBE")))
+                    Dim codE As Integer = Integer.Parse(orEmp("E_LINEA_SUBE_DB"))
+                    Dim codL As Integer = Integer.Parse(orEmp("E_LINEA_SUBE"))
 
                     Dim empresa As DatosEmpresa = listaEmpresas.FirstOrDefault(Function(x) x.Empresa = codE)
                     If Not IsNothing(empresa) Then
