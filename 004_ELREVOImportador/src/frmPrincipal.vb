@@ -692,8 +692,7 @@ Public Class frmPrincipal
         Try
             ' The stream is closed at once, leaving an empty marker file and no open handle that
             ' would block its deletion.
-            Dim f As Object = File.Create(Path.Combine(p, "CTRLProcesando.txt"))
-            f.Close()
+            File.Create(Path.Combine(p, "CTRLProcesando.txt")).Close()
         Catch ex As Exception
             msg = String.Format("Error creando archivo de control de importación - {0}", ex.Message)
             Return False
@@ -707,8 +706,7 @@ Public Class frmPrincipal
         Log.Debug("Borrando Archivo de Control de Importación")
         SetAccion("Borrando Archivo de Control de Importación")
         Try
-            Dim f As String = Path.Combine(p, "CTRLProcesando.txt")
-            File.Delete(f)
+            File.Delete(Path.Combine(p, "CTRLProcesando.txt"))
         Catch ex As Exception
             msg = String.Format("Borrando Archivo de Control de Importación - {0}", ex.Message)
             Return False
