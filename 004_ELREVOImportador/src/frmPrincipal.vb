@@ -658,24 +658,24 @@ Public Class frmPrincipal
     ''' Returns True, meaning do not import, when any of the three markers exists. Copying and
     ''' downloading markers produce the same message.
     ''' </summary>
-    Private Function RevisarArchivoControl(p As String, ByRef msg As String) As Boolean
+    Private Function RevisarArchivoControl(carpeta As String, ByRef msg As String) As Boolean
         Log.Debug("Revisando archivo de control de copiado")
         SetAccion("Revisando archivo de control de copiado")
-        If File.Exists(Path.Combine(p, "CTRLCopiando.txt")) Then
+        If File.Exists(Path.Combine(carpeta, "CTRLCopiando.txt")) Then
             msg = "No se importan archivos nuevos porque actualmente se están descargando archivos"
             Return True
         Else
             Log.Trace("No se encontró archvivo de control de copiado")
             Log.Debug("Revisando archivo de control de descarga")
             SetAccion("Revisando archivo de control de descarga")
-            If File.Exists(Path.Combine(p, "CTRLDescargando.txt")) Then
+            If File.Exists(Path.Combine(carpeta, "CTRLDescargando.txt")) Then
                 msg = "No se importan archivos nuevos porque actualmente se están descargando archivos"
                 Return True
             Else
                 Log.Trace("No se encontró archvivo de control de descarga")
                 Log.Debug("Revisando archivo de control de importación")
                 SetAccion("Revisando archivo de control de importación")
-                If File.Exists(Path.Combine(p, "CTRLProcesando.txt")) Then
+                If File.Exists(Path.Combine(carpeta, "CTRLProcesando.txt")) Then
                     msg = "No se importan archivos nuevos porque el importador ya está en ejecución"
                     Return True
                 Else
@@ -686,13 +686,13 @@ Public Class frmPrincipal
         Return False
     End Function
 
-    Private Function CrearArchivoControlImportacion(p As String, ByRef msg As String) As Boolean
+    Private Function CrearArchivoControlImportacion(carpeta As String, ByRef msg As String) As Boolean
         Log.Debug("Creando archivo de control de importación")
         SetAccion("Creando archivo de control de importación")
         Try
             ' The stream is closed at once, leaving an empty marker file and no open handle that
             ' would block its deletion.
-            File.Create(Path.Combine(p, "CTRLProcesando.txt")).Close()
+            File.Create(Path.Combine(carpeta, "CTRLProcesando.txt")).Close()
         Catch ex As Exception
             msg = String.Format("Error creando archivo de control de importación - {0}", ex.Message)
             Return False
@@ -702,11 +702,11 @@ Public Class frmPrincipal
         Return True
     End Function
 
-    Private Function BorrarArchivoControlImportacion(p As String, ByRef msg As String) As Boolean
+    Private Function BorrarArchivoControlImportacion(carpeta As String, ByRef msg As String) As Boolean
         Log.Debug("Borrando Archivo de Control de Importación")
         SetAccion("Borrando Archivo de Control de Importación")
         Try
-            File.Delete(Path.Combine(p, "CTRLProcesando.txt"))
+            File.Delete(Path.Combine(carpeta, "CTRLProcesando.txt"))
         Catch ex As Exception
             msg = String.Format("Borrando Archivo de Control de Importación - {0}", ex.Message)
             Return False
