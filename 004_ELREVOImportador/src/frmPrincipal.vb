@@ -313,7 +313,7 @@ Public Class frmPrincipal
     Private Function CargarEmpresas(ByRef msg As String) As Boolean
         Log.Debug("Obteniendo lista de empresas")
         SetAccion("Obteniendo lista de empresas")
-        Dim dt As Object = oEmp.Buscar("", Nothing)
+        Dim dt As DataTable = oEmp.Buscar("", Nothing)
         If dt Is Nothing Then
             Log.Fatal("Error al obtener lista de empresas - {0}", oEmp.MessageError)
             msg = String.Format("Error al obtener lista de empresas - {0}", oEmp.MessageError)
