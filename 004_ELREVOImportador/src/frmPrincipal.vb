@@ -119,7 +119,7 @@ Public Class frmPrincipal
         Log.Debug("Leyendo parámetros")
         SetAccion("Leyendo parámetros")
         ' Global parameters come from RENROVAN000 on the same server. oPamEmp reuses oEmp's connection.
-        oPam.Inicializar(serverDataBase, "RENROVAN000", userDataBase, passwordDataBase, True, 30, False)
+        oPam.Inicializar(serverDataBase, nameDataBase, userDataBase, passwordDataBase, True, 30, False)
         oPamEmp.InicializarC(oEmp.Conexion)
 
         Try
