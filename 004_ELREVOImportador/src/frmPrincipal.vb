@@ -440,15 +440,15 @@ Public Class frmPrincipal
         SetAccion(String.Format("Leyendo binario {0}", nombre))
         Try
 
-            Dim binas As New SubeConvertBin.UnificadoFileConverter()
+            Dim convertidor As New SubeConvertBin.UnificadoFileConverter()
             Log.Trace("    Parseando archivo")
 
-            Dim DatosArchivo As SubeConvertBin.FileDataView = binas.ReadFile(binario, salteaImportesInvalidos, valorImporteInvalido, False)
+            Dim DatosArchivo As SubeConvertBin.FileDataView = convertidor.ReadFile(binario, salteaImportesInvalidos, valorImporteInvalido, False)
 
 
             If DatosArchivo Is Nothing Then
-                Log.Error("No se importa el binario {0} - {1}", nombre, binas.MessageError)
-                msg = String.Format("No se importa el binario {0} - {1}", nombre, binas.MessageError)
+                Log.Error("No se importa el binario {0} - {1}", nombre, convertidor.MessageError)
+                msg = String.Format("No se importa el binario {0} - {1}", nombre, convertidor.MessageError)
                 MoverArchivo(binario, pathRechazados)
                 Return True
             End If
